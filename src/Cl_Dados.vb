@@ -602,7 +602,7 @@ Public Class Cl_Dados
     ''' <summary>
     ''' Only the stock and reorder columns are written. Each one has its decimal comma converted.
     ''' </summary>
-    Public Function UpdateArtigo_Norledex(ByVal dtIn As DataTable, ByVal sArt As String) As Boolean
+    Public Function UpdateArtigo_Grilo(ByVal dtIn As DataTable, ByVal sArt As String) As Boolean
         Dim stSQL As String = String.Empty
         Dim bResultado As Boolean = False
 

@@ -283,11 +283,11 @@ Partial Public Class FrmImportar
         Select Case sVersaoAPP
             Case "A"
                 ' In Visual Basic, a Nothing string also equals "", so an unset value goes to
-                ' Grava_Norledex.
+                ' Grava_Grilo.
                 If sSinalArtigos = "" Then
-                    Grava_Norledex()
+                    Grava_Grilo()
                 Else
-                    Grava_Norledex_Artigos()
+                    Grava_Grilo_Artigos()
                 End If
             Case "B"
                 Grava_Valritec()

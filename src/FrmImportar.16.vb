@@ -26,7 +26,7 @@ Partial Public Class FrmImportar
     ''' Writes the grid rows into every selected database: articles, then supplier purchase prices,
     ''' then optional warehouse stock limits, in that order for each row.
     ''' </summary>
-    Public Sub Grava_L3W()
+    Public Sub Grava_GALRONIX()
         Dim oRecordex As Syncfusion.Grouping.Record
 
         Dim oTabela As System.Data.DataTable
@@ -175,7 +175,7 @@ Partial Public Class FrmImportar
                                 ' An existing article is written back only when at least one grid
                                 ' field was filled.
                                 If Gravar Then
-                                    oDados.UpdateArtigo_L3W(oTabela, oRecordex.GetValue("Artigo").ToString())
+                                    oDados.UpdateArtigo_GALRONIX(oTabela, oRecordex.GetValue("Artigo").ToString())
                                 End If
                             End If
                         End If

@@ -5,7 +5,7 @@ Imports Syncfusion.GridHelperClasses
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
-    Public Sub Grava_s4B()
+    Public Sub Grava_ralveRo()
         Dim oRecord As Syncfusion.Grouping.Record
         Dim oResults As DataTable
         Dim iRecords As Int16
@@ -24,7 +24,7 @@ Partial Public Class FrmImportar
                     oResults = oDados.LerArtigo(oRecord.GetValue("Artigo").ToString)
                     If oResults.Rows.Count > 0 Then
                         oResults.Rows(0)("PVPSIVA") = oRecord.GetValue("PVPsIVA")
-                        oDados.UpdateArtigo_IBD(oResults, oRecord.GetValue("Artigo").ToString)
+                        oDados.UpdateArtigo_JalveLia(oResults, oRecord.GetValue("Artigo").ToString)
                     End If
                 End If
                 If Not IsDBNull(oRecord.GetValue("M2")) Then
@@ -80,7 +80,6 @@ Partial Public Class FrmImportar
         End If
         sLicenciamento = objLic.Cliente
         sVersaoAPP = objLic.Versao
-        sVersaoAPP = "J"
     End Sub
 
     ''' <summary>

@@ -1,4 +1,3 @@
-Imports Interop
 Imports System.Runtime.InteropServices
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.GridHelperClasses
@@ -28,7 +27,7 @@ Partial Public Class FrmImportar
     ''' Norledex layout: column 0 is the article, and columns 1 to 8 are stock limits, reorder
     ''' point, day counts and minimum quantities. Descr holds the article name or the error.
     ''' </summary>
-    Public Sub PreencheExcel_Norledex_Artigos()
+    Public Sub PreencheExcel_Grilo_Artigos()
 
         Dim dt As DataTable
 

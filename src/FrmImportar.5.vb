@@ -9,7 +9,7 @@ Imports Syncfusion.Grouping
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
-    Sub PreencheExcel_L3W()
+    Sub PreencheExcel_GALRONIX()
         Dim dt As DataTable
         Dim iStatus As Int16 = 1
         Dim sDescr = ""
@@ -204,7 +204,7 @@ Partial Public Class FrmImportar
 
     End Sub
 
-    Sub PreencheExcel_s4B()
+    Sub PreencheExcel_ralveRo()
         Dim dt As DataTable
 
         Dim sDescr = ""
@@ -214,7 +214,7 @@ Partial Public Class FrmImportar
 
         For Each dr16 As DataRow In dtExcel.Rows
             lContador = lContador + 1
-            ' As in PreencheExcel_L3W, row 0 of dtExcel is skipped.
+            ' As in PreencheExcel_GALRONIX, row 0 of dtExcel is skipped.
             If lContador > 0 Then
                 'MOVER DADOS DO EXCEL PARA DBANCO DE DADOS
                 Dim row As DataRow

@@ -1,4 +1,3 @@
-Imports Interop.Excel
 Imports System.Math
 Imports System.Data.OleDb
 Imports System.Data.SqlClient

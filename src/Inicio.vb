@@ -1,0 +1,5 @@
+Module Inicio
+    Sub Main()
+        Application.Run(New FrmImportar)
+    End Sub
+End Module
