@@ -60,12 +60,13 @@ Public Module Apoio
         Return IO.Path.Combine(Pasta, sNome & ".isi")
     End Function
 
-    ' An .xlsx whose first sheet (named sFolha) holds the rows; Nothing leaves a cell empty.
+    ' An .xlsx whose first sheet (named sFolha) holds the header and the rows; Nothing leaves a cell
+    ' empty. The PreencheExcel_ routines skip the first row under the header: it is left empty.
     Public Function Folha(ByVal sFolha As String, ByVal ParamArray linhas()() As Object) As String
         Dim livro As New XSSFWorkbook()
         Dim f = livro.CreateSheet(sFolha)
         For i As Integer = 0 To linhas.Length - 1
-            Dim r = f.CreateRow(i)
+            Dim r = f.CreateRow(If(i = 0, 0, i + 1))
             For j As Integer = 0 To linhas(i).Length - 1
                 If TypeOf linhas(i)(j) Is Double OrElse TypeOf linhas(i)(j) Is Integer Then
                     r.CreateCell(j).SetCellValue(CDbl(linhas(i)(j)))
@@ -129,6 +130,23 @@ Public Module Apoio
         acoes.AddRange(mais)
         Dim d As New Dialogos(acoes.ToArray())
         d.Correr(Sub() Clicar(f, "Bt_Folder"))
+        Return d
+    End Function
+
+    ' One of the form's controls, by its name.
+    Public Function Controlo(ByVal f As Form, ByVal sNome As String) As Control
+        Return CType(Campo(f, "_" & sNome), Control)
+    End Function
+
+    ' Whether the control is set visible (a control of a form never shown reads as hidden).
+    Public Function Visivel(ByVal c As Control) As Boolean
+        Return GetType(Control).GetField("is_visible", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(c)
+    End Function
+
+    ' Confirms with Yes and gives what the dialogs said.
+    Public Function Confirmar(ByVal f As Form) As Dialogos
+        Dim d As New Dialogos(Dialogos.Sim)
+        d.Correr(Sub() Clicar(f, "BtConf"))
         Return d
     End Function
 
