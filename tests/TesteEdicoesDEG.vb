@@ -20,6 +20,8 @@ Public Class TesteEdicoesDEG
         Confirmar(f)
         Assert.Equal("100.0000|123.0000", Ler("erp_d", "SELECT CONCAT_WS('|', PVPSIVA, PVPCIVA) FROM Artigos WHERE CODIGO='B1'"))
         Assert.Equal(0D, CDec(Ler("erp_d", "SELECT PVPSIVA FROM Artigos WHERE CODIGO='Z'")))
+        CType(Controlo(f, "Rb_Artigos"), RadioButton).Checked = True
+        Assert.True(Visivel(Controlo(f, "Tb_Campo")) And Visivel(Controlo(f, "Lb_Campo")))
     End Sub
 
     <Fact>

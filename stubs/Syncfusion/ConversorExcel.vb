@@ -7,7 +7,6 @@ Imports Syncfusion.Windows.Forms.Grid.Grouping
 Namespace Syncfusion.GridExcelConverter
     Public Enum ConverterOptions
         [Default]
-        Visible
     End Enum
 End Namespace
 

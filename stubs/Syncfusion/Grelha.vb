@@ -17,7 +17,6 @@ End Namespace
 
 Namespace Syncfusion.Windows.Forms
     Public Enum GridVisualStyles
-        SystemTheme
         Office2016Colorful
     End Enum
 End Namespace
