@@ -313,7 +313,7 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         Friend Linhas As DataView
         Friend FiltroLigado As Boolean
         Private ReadOnly filtros As New Dictionary(Of String, TextBox)(StringComparer.OrdinalIgnoreCase)
-        Private origem As Object
+        Private ReadOnly cumpridas As New Dictionary(Of GridConditionalFormatDescriptor, HashSet(Of DataRow))
 
         Public ReadOnly Property TableDescriptor As GridTableDescriptor
         Public ReadOnly Property TableOptions As GridTableOptions
@@ -351,12 +351,13 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         ' A DataTable: one column for each of its columns, the column settings and conditions start anew.
         Public Property DataSource As Object
             Get
-                Return origem
+                Return Linhas?.Table
             End Get
             Set(value As Object)
-                origem = value
                 Dim tabela As DataTable = CType(value, DataTable)
                 Linhas = New DataView(tabela)
+                cumpridas.Clear()
+                AddHandler Linhas.ListChanged, Sub() cumpridas.Clear()
                 Vista.DataSource = Nothing
                 Vista.Columns.Clear()
                 TableDescriptor.Columns.Clear()
@@ -375,10 +376,16 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             End Set
         End Property
 
-        ' True when the record meets a conditional format's expression.
+        ' The first conditional format whose expression the record meets. Each expression is evaluated
+        ' once over the table and kept until the rows change.
         Friend Function Condicao(ByVal linha As DataRow) As GridConditionalFormatDescriptor
             For Each cf As GridConditionalFormatDescriptor In TableDescriptor.ConditionalFormats
-                If Array.IndexOf(linha.Table.Select(cf.Expression), linha) >= 0 Then Return cf
+                Dim linhasCf As HashSet(Of DataRow) = Nothing
+                If Not cumpridas.TryGetValue(cf, linhasCf) Then
+                    linhasCf = New HashSet(Of DataRow)(linha.Table.Select(cf.Expression))
+                    cumpridas.Add(cf, linhasCf)
+                End If
+                If linhasCf.Contains(linha) Then Return cf
             Next
             Return Nothing
         End Function
