@@ -213,7 +213,7 @@ Partial Public Class FrmImportar
                                     RowX("DataPart") = oRecordex.GetValue("DataPr")
                                 End If
                                 RowX("Prprox") = TransformaEmDecimal(oRecordex.GetValue("PrecoPr").ToString())
-                                RowX("DescProx") = TransformaEmString(oRecordex.GetValue("DescPr").ToString())
+                                RowX("DescProx") = TransformaEmDecimal(oRecordex.GetValue("DescPr").ToString())
                                 RowX("CustAd1") = 0
                                 RowX("CustAd2") = 0
                                 RowX("CustAd3") = 0

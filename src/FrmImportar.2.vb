@@ -718,7 +718,7 @@ Partial Public Class FrmImportar
 
                     ' A blank currency defaults to EUR. Anything else is cut to its first 3
                     ' characters.
-                    If Row(1) = "" Or IsDBNull(Row(1)) Then
+                    If IsDBNull(Row(1)) OrElse Row(1) = "" Then
                         NewRow("Moeda") = "EUR"
                     Else
                         NewRow("Moeda") = Mid(Trim(Row(1)), 1, 3)

@@ -9,14 +9,16 @@ Public Class TesteEdicaoA
         Assert.Equal("Importar Preços (Empresa erp_a )", f.Text)
         Importar(f, Folha("Precos", {"Artigo", "Moeda", "Linha", "DataInicio", "PVP", "PVPIVA"},
                           {"A1", "EUR", 1, "05-03-2024", 12.5, 15.38},
-                          {"A2", "EUR", 1, "06-03-2024", 2, 2.46}))
-        Assert.Equal(2, Registos(f).Count)
+                          {"A2", "EUR", 1, "06-03-2024", 2, 2.46},
+                          {"A1", Nothing, 2, "05-03-2024", 3, 3.69}))
+        Assert.Equal(3, Registos(f).Count)
         Assert.Equal("Parafuso", Registos(f)(0).GetValue("Descr"))
         Dim c = Confirmar(f)
         Assert.Equal(12.5D, CDec(Ler("erp_a", "SELECT PVP FROM Precos WHERE ARTIGO='A1' AND LINPRC=1")))
         Assert.Equal(New Date(2024, 3, 5), CDate(Ler("erp_a", "SELECT DATINIC FROM Precos WHERE ARTIGO='A1'")))
         Assert.Equal(2D, CDec(Ler("erp_a", "SELECT PVP FROM Precos WHERE ARTIGO='A2'")))
         Assert.Equal(1L, CLng(Ler("erp_a", "SELECT COUNT(*) FROM Precos WHERE ARTIGO='A2'")))
+        Assert.Equal("EUR", Ler("erp_a", "SELECT MOEDA FROM Precos WHERE ARTIGO='A1' AND LINPRC=2"))
         Assert.Contains("Importar Artigos Precos|Operação concluída!", c.Vistos)
     End Sub
 

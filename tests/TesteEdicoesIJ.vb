@@ -16,13 +16,14 @@ Public Class TesteEdicoesIJ
         Assert.Equal("Importar (Empresa erp_i1 )", f.Text)
         Importar(f, Folha("I", CabecalhoI,
                           {"N1", "G1", Nothing, Nothing, "Novo", 9.5, "S", 6, "F1", "15/03/2024", 4.25, 5, 11, Nothing, "N1", "M1", 2, 20, "S", "F1"},
-                          {"I1", Nothing, Nothing, Nothing, "Renovado", 7, Nothing, Nothing, Nothing, Nothing, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}))
+                          {"I1", Nothing, Nothing, Nothing, "Renovado", 7, Nothing, Nothing, Nothing, Nothing, 3, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "F1"}))
         Assert.True(Controlo(f, "BtConf").Enabled)
-        Confirmar(f)
+        Assert.Contains("Importar Artigos Precos|Operação concluída!", Confirmar(f).Vistos)
         For Each sBd As String In {"erp_i1", "erp_i2"}
             Assert.Equal("Novo|12|9.5000|-1|6.0000|F1|11.0000", Ler(sBd, "SELECT CONCAT_WS('|', NOME, NUMERO, PVPSIVA, INACTIVO, QTMINCOM, FORNEC, PVP3_SEM_IVA) FROM Artigos WHERE CODIGO='N1'"))
             Assert.Equal("Renovado|7.0000", Ler(sBd, "SELECT CONCAT_WS('|', NOME, PVPSIVA) FROM Artigos WHERE CODIGO='I1'"))
             Assert.Equal("4.2500|2024-03-15", Ler(sBd, "SELECT CONCAT_WS('|', PRPROX, DATE(DATAPART)) FROM AjudaCmp WHERE ARTIGO='N1' AND FORNECED='F1'"))
+            Assert.Equal("3.0000|0.0000", Ler(sBd, "SELECT CONCAT_WS('|', PRPROX, DESCPROX) FROM AjudaCmp WHERE ARTIGO='I1' AND FORNECED='F1'"))
         Next
         Assert.Equal("2.0000|20.0000|1", Ler("erp_i1", "SELECT CONCAT_WS('|', STCMINAR, STCMAXAR, STCREPAR) FROM ArtArm WHERE ARTIGO='N1'"))
         Assert.Null(Ler("erp_i2", "SELECT ARTIGO FROM ArtArm"))
