@@ -224,68 +224,117 @@ Partial Public Class FrmImportar
     Public Sub Grava_ABA()
 
         Dim oReg As Syncfusion.Grouping.Record
-        Dim oDt, dtDefeito As DataTable
+        Dim oDt As DataTable
         Dim oDr As DataRow
-        Dim i, imax, Numero As Long
-        Dim sArtigo, p() As String
-        Dim ss, bNovo As Boolean
-        ' Artigos column = grid column; the first list holds text, the second numbers.
-        Dim Textos() As String = {"Nome=Nome", "Abrev=Abrev", "Observ=Observ", "BlNotas=BlNotas", "Grupo=Grupo", "Familia=Familia", "SubFamil=SubFamil", "CodPauta=CodPautal", "Fornec=Fornec", "UnBase=UnBase", "ArtSubst=ArtSubs", "ArtAssoc=ArtAssoc"}
-        Dim Numeros() As String = {"IVA=IVA", "CtrStock=CtrStock", "Peso=Peso", "PesoLiq=PesoLiq", "QtdMinEn=QtdMinEn", "PVPSIVA=PVPsIVA", "PCMPSIVA=PCPsIVA", "STMIN=StkMin", "STMAX=StkMax", "PontoEnc=PontoEnc", "Inactivo=Inativo", "Desconto_Compra=DescontoCompra", "PVALSIVA=PVP2", "PVP3_SEM_IVA=PVP3", "PrzEntVn=PrzEntVn"}
+        Dim oDc As DataColumn
+        Dim i As Long
+        Dim imax As Long
+        Dim iLinha As Int16
+        Dim ss As Boolean = False
+        Dim dtDefeito As System.Data.DataTable
+        Dim lArtigo As Boolean = False
+        Dim Numero As Long
 
+        'Obter o Artigo de Defeito
         dtDefeito = oDados.LerArtigo(sArtDef)
         If dtDefeito.Rows.Count = 0 Then
             MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, "Importar Artigos Precos")
             Exit Sub
         End If
+
         Numero = ProximoNumero()
 
+        'Ciclo por todas as linhas do Grid
         imax = Me.Grid.Table.Records.Count - 1
         For i = 0 To imax
+            lArtigo = False
             oReg = Me.Grid.Table.Records(i)
             If oReg.GetValue("Existe") = 0 Then
-                sArtigo = oReg.GetValue("Codigo").ToString
-                oDt = oDados.LerArtigo(sArtigo)
-                bNovo = oDt.Rows.Count = 0
-                If bNovo Then
+                oDt = oDados.LerArtigo(oReg.GetValue("Codigo").ToString)
+                If oDt.Rows.Count = 0 Then
+                    'Novo Artigo Ficha
                     oDr = oDt.NewRow()
                     Numero = Numero + 1
-                    For Each oDc As DataColumn In dtDefeito.Columns
+                    For Each oDc In dtDefeito.Columns
                         Select Case oDc.ColumnName
-                            Case UCase("Codigo") : oDr("Codigo") = sArtigo
+                            Case UCase("Codigo") : oDr("Codigo") = oReg.GetValue("Codigo").ToString
                             Case UCase("Numero") : oDr("Numero") = Numero
-                            Case UCase("DBTS")
+                            Case UCase("CodBarra") : oDr("CodBarra") = oReg.GetValue("Barras").ToString
+                            Case UCase("Nome") : oDr("Nome") = oReg.GetValue("Nome").ToString
+                            Case UCase("Abrev") : oDr("Abrev") = oReg.GetValue("Abrev").ToString
+                            Case UCase("IVA") : If oReg.GetValue("IVA").ToString = "" Then oDr("IVA") = 0 Else oDr("IVA") = oReg.GetValue("IVA").ToString
+                            Case UCase("Observ") : oDr("Observ") = oReg.GetValue("Observ").ToString
+                            Case UCase("BlNotas") : oDr("BlNotas") = oReg.GetValue("BlNotas").ToString
+                            Case UCase("Grupo") : oDr("Grupo") = oReg.GetValue("Grupo").ToString
+                            Case UCase("Familia") : oDr("Familia") = oReg.GetValue("Familia").ToString
+                            Case UCase("SubFamil") : oDr("SubFamil") = oReg.GetValue("SubFamil").ToString
+                            Case UCase("CtrStock") : If oReg.GetValue("CtrStock").ToString = "" Then oDr("CtrStock") = 0 Else oDr("CtrStock") = oReg.GetValue("CtrStock").ToString
+                            Case UCase("CodPauta") : oDr("CodPauta") = oReg.GetValue("CodPautal").ToString
+                            Case UCase("Peso") : If oReg.GetValue("Peso").ToString = "" Then oDr("Peso") = 0 Else oDr("Peso") = oReg.GetValue("Peso").ToString
+                            Case UCase("PesoLiq") : If oReg.GetValue("PesoLiq").ToString = "" Then oDr("PesoLiq") = 0 Else oDr("PesoLiq") = oReg.GetValue("PesoLiq").ToString
+                            Case UCase("Fornec") : oDr("Fornec") = oReg.GetValue("Fornec").ToString
+                            Case UCase("QtdMinEn") : If oReg.GetValue("QtdMinEn").ToString = "" Then oDr("QtdMinEn") = 0 Else oDr("QtdMinEn") = oReg.GetValue("QtdMinEn").ToString
+                            Case UCase("PVPSIVA") : If oReg.GetValue("PVPsIVA").ToString = "" Then oDr("PVPSIVA") = 0 Else oDr("PVPSIVA") = oReg.GetValue("PVPsIVA").ToString
+                            Case UCase("PCMPSIVA") : If oReg.GetValue("PCPsIVA").ToString = "" Then oDr("PCMPSIVA") = 0 Else oDr("PCMPSIVA") = oReg.GetValue("PCPsIVA").ToString
+                            Case UCase("UnBase") : oDr("UnBase") = oReg.GetValue("UnBase").ToString
+                            Case UCase("STMIN") : If oReg.GetValue("StkMin").ToString = "" Then oDr("STMIN") = 0 Else oDr("STMIN") = oReg.GetValue("StkMin").ToString
+                            Case UCase("STMAX") : If oReg.GetValue("StkMax").ToString = "" Then oDr("STMAX") = 0 Else oDr("STMAX") = oReg.GetValue("StkMax").ToString
+                            Case UCase("PontoEnc") : If oReg.GetValue("PontoEnc").ToString = "" Then oDr("PontoEnc") = 0 Else oDr("PontoEnc") = oReg.GetValue("PontoEnc").ToString
+                            Case UCase("ArtSubst") : oDr("ArtSubst") = oReg.GetValue("ArtSubs").ToString
+                            Case UCase("ArtAssoc") : oDr("ArtAssoc") = oReg.GetValue("ArtAssoc").ToString
+                            Case UCase("Inactivo") : If oReg.GetValue("Inativo").ToString = "" Then oDr("Inactivo") = 0 Else oDr("Inactivo") = oReg.GetValue("Inativo").ToString
+                            Case UCase("Desconto_Compra") : If oReg.GetValue("DescontoCompra").ToString = "" Then oDr("Desconto_Compra") = 0 Else oDr("Desconto_Compra") = oReg.GetValue("DescontoCompra").ToString
+                            Case UCase("PVALSIVA") : If oReg.GetValue("PVP2").ToString = "" Then oDr("PVALSIVA") = 0 Else oDr("PVALSIVA") = oReg.GetValue("PVP2").ToString
+                            Case UCase("PVP3_SEM_IVA") : If oReg.GetValue("PVP3").ToString = "" Then oDr("PVP3_SEM_IVA") = 0 Else oDr("PVP3_SEM_IVA") = oReg.GetValue("PVP3").ToString
+                            Case UCase("PrzEntVn") : If oReg.GetValue("PrzEntVn").ToString = "" Then oDr("PrzEntVn") = 0 Else oDr("PrzEntVn") = oReg.GetValue("PrzEntVn").ToString
+                            Case UCase("DBTS") : Continue For
                             Case Else : oDr(oDc.ColumnName) = dtDefeito.Rows(0)(oDc.ColumnName)
                         End Select
                     Next
-                Else
-                    oDr = oDt.Rows(0)
-                End If
-                For Each sPar As String In Textos
-                    p = Split(sPar, "=")
-                    If bNovo Or oReg.GetValue(p(1)).ToString > "" Then oDr(p(0)) = oReg.GetValue(p(1)).ToString
-                Next
-                For Each sPar As String In Numeros
-                    p = Split(sPar, "=")
-                    If oReg.GetValue(p(1)).ToString > "" Then oDr(p(0)) = oReg.GetValue(p(1)).ToString Else If bNovo Then oDr(p(0)) = 0
-                Next
-                If bNovo Then
                     oDt.Rows.Add(oDr)
-                    oDados.GravarArtigo(oDt, sArtigo)
-                Else
-                    oDados.UpdateArtigo_ABA(oDt, sArtigo)
+                    'Append
+                    oDados.GravarArtigo(oDt, oReg.GetValue("Codigo").ToString)
+                Else 'Artigo Existe
+                    If oReg.GetValue("Nome") > "" Then oDt.Rows(0).Item("Nome") = oReg.GetValue("Nome").ToString : lArtigo = True
+                    If oReg.GetValue("Abrev") > "" Then oDt.Rows(0).Item("Abrev") = oReg.GetValue("Abrev").ToString : lArtigo = True
+                    If oReg.GetValue("IVA") > "" Then oDt.Rows(0).Item("IVA") = oReg.GetValue("IVA").ToString : lArtigo = True
+                    If oReg.GetValue("Observ") > "" Then oDt.Rows(0).Item("Observ") = oReg.GetValue("Observ").ToString : lArtigo = True
+                    If oReg.GetValue("BlNotas") > "" Then oDt.Rows(0).Item("BlNotas") = oReg.GetValue("BlNotas").ToString : lArtigo = True
+                    If oReg.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oReg.GetValue("Grupo").ToString : lArtigo = True
+                    If oReg.GetValue("Familia") > "" Then oDt.Rows(0).Item("Familia") = oReg.GetValue("Familia").ToString : lArtigo = True
+                    If oReg.GetValue("SubFamil") > "" Then oDt.Rows(0).Item("SubFamil") = oReg.GetValue("SubFamil").ToString : lArtigo = True
+                    If oReg.GetValue("CtrStock") > "" Then oDt.Rows(0).Item("CtrStock") = oReg.GetValue("CtrStock").ToString : lArtigo = True
+                    If oReg.GetValue("CodPautal") > "" Then oDt.Rows(0).Item("CodPauta") = oReg.GetValue("CodPautal").ToString : lArtigo = True
+                    If oReg.GetValue("Peso") > "" Then oDt.Rows(0).Item("Peso") = oReg.GetValue("Peso").ToString : lArtigo = True
+                    If oReg.GetValue("PesoLiq") > "" Then oDt.Rows(0).Item("PesoLiq") = oReg.GetValue("PesoLiq").ToString : lArtigo = True
+                    If oReg.GetValue("Fornec") > "" Then oDt.Rows(0).Item("Fornec") = oReg.GetValue("Fornec").ToString : lArtigo = True
+                    If oReg.GetValue("QtdMinEn") > "" Then oDt.Rows(0).Item("QtdMinEn") = oReg.GetValue("QtdMinEn").ToString : lArtigo = True
+                    If oReg.GetValue("PVPsIVA") > "" Then oDt.Rows(0).Item("PVPSIVA") = oReg.GetValue("PVPsIVA").ToString : lArtigo = True
+                    If oReg.GetValue("PCPsIVA") > "" Then oDt.Rows(0).Item("PCMPSIVA") = oReg.GetValue("PCPsIVA").ToString : lArtigo = True
+                    If oReg.GetValue("UnBase") > "" Then oDt.Rows(0).Item("UnBase") = oReg.GetValue("UnBase").ToString : lArtigo = True
+                    If oReg.GetValue("StkMin") > "" Then oDt.Rows(0).Item("STMIN") = oReg.GetValue("StkMin").ToString : lArtigo = True
+                    If oReg.GetValue("StkMax") > "" Then oDt.Rows(0).Item("STMAX") = oReg.GetValue("StkMax").ToString : lArtigo = True
+                    If oReg.GetValue("PontoEnc") > "" Then oDt.Rows(0).Item("PontoEnc") = oReg.GetValue("PontoEnc").ToString : lArtigo = True
+                    If oReg.GetValue("ArtSubs") > "" Then oDt.Rows(0).Item("ArtSubst") = oReg.GetValue("ArtSubs").ToString : lArtigo = True
+                    If oReg.GetValue("ArtAssoc") > "" Then oDt.Rows(0).Item("ArtAssoc") = oReg.GetValue("ArtAssoc").ToString : lArtigo = True
+                    If oReg.GetValue("Inativo") > "" Then oDt.Rows(0).Item("Inactivo") = oReg.GetValue("Inativo").ToString : lArtigo = True
+                    If oReg.GetValue("DescontoCompra") > "" Then oDt.Rows(0).Item("Desconto_Compra") = oReg.GetValue("DescontoCompra").ToString : lArtigo = True
+                    If oReg.GetValue("PVP2") > "" Then oDt.Rows(0).Item("PVALSIVA") = oReg.GetValue("PVP2").ToString : lArtigo = True
+                    If oReg.GetValue("PVP3") > "" Then oDt.Rows(0).Item("PVP3_SEM_IVA") = oReg.GetValue("PVP3").ToString : lArtigo = True
+                    If oReg.GetValue("PrzEntVn") > "" Then oDt.Rows(0).Item("PrzEntVn") = oReg.GetValue("PrzEntVn").ToString : lArtigo = True
+                    If lArtigo Then oDados.UpdateArtigo_ABA(oDt, oReg.GetValue("Codigo").ToString)
                 End If
 
                 'Linhas de Preços 2 e 3 (EUR)
-                For Each iLinha As Int16 In New Int16() {2, 3}
-                    If oReg.GetValue("PVP" & iLinha).ToString > "" Then
-                        oDt = oDados.LerLinhaPrecos(sArtigo, "EUR", iLinha)
+                For iLinha = 2 To 3
+                    If oReg.GetValue("PVP" & iLinha) > "" Then
+                        oDt = oDados.LerLinhaPrecos(oReg.GetValue("Codigo").ToString, "EUR", iLinha)
                         If oDt.Rows.Count > 0 Then
                             oDt.Rows(0)("PVP") = oReg.GetValue("PVP" & iLinha).ToString
-                            oDados.UpdateLinhaPrecos_ABA(oDt, sArtigo, iLinha)
+                            oDados.UpdateLinhaPrecos_ABA(oDt, oReg.GetValue("Codigo").ToString, iLinha)
                         Else
                             oDr = oDt.NewRow()
-                            PreparaRegistoPrecos(oDr, sArtigo, iLinha, TransformaEmDecimal(oReg.GetValue("PVP" & iLinha).ToString))
+                            PreparaRegistoPrecos(oDr, oReg.GetValue("Codigo").ToString, iLinha, TransformaEmDecimal(oReg.GetValue("PVP" & iLinha).ToString))
                             oDt.Rows.Add(oDr)
                             oDados.GravaLinhaPrecos_ABA(oDt)
                         End If
@@ -293,13 +342,13 @@ Partial Public Class FrmImportar
                 Next
 
                 'Ajuda de Compra
+                ss = False
                 If oReg.GetValue("Forneced") > "" Then
-                    ss = False
-                    oDt = oDados.LerAjudaCompra(sArtigo, oReg.GetValue("Forneced"))
+                    oDt = oDados.LerAjudaCompra(oReg.GetValue("Codigo").ToString, oReg.GetValue("Forneced"))
                     If oDt.Rows.Count = 0 Then
                         ss = True
                         oDr = oDt.NewRow()
-                        oDr("Artigo") = sArtigo
+                        oDr("Artigo") = oReg.GetValue("Codigo").ToString
                         oDr("Forneced") = oReg.GetValue("Forneced").ToString
                         oDr("RefArt") = oReg.GetValue("RefArt").ToString
                         oDr("Descr") = Mid(oReg.GetValue("Nome").ToString, 1, 50)
@@ -324,45 +373,52 @@ Partial Public Class FrmImportar
                         If oReg.GetValue("PrProx") > "" Then oDt.Rows(0).Item("Prprox") = oReg.GetValue("PrProx").ToString : ss = True
                         If oReg.GetValue("DescProx") > "" Then oDt.Rows(0).Item("DescProx") = oReg.GetValue("DescProx").ToString : ss = True
                     End If
-                    If ss Then oDados.GravarAjudaCompra(oDt, sArtigo, oReg.GetValue("Forneced"))
+                    If ss Then oDados.GravarAjudaCompra(oDt, oReg.GetValue("Codigo").ToString, oReg.GetValue("Forneced"))
                 End If
 
                 'Codigo Barras
                 If oReg.GetValue("Barras") > "" Then
-                    oDt = oDados.LerCodBarras(sArtigo, oReg.GetValue("Barras").ToString)
+                    oDt = oDados.LerCodBarras(oReg.GetValue("Codigo").ToString, oReg.GetValue("Barras").ToString)
                     If oDt.Rows.Count = 0 Then
+                        'Novo Codigo Barra
                         oDr = oDt.NewRow()
                         oDr("Codigo") = oReg.GetValue("Barras")
-                        oDr("Artigo") = sArtigo
+                        oDr("Artigo") = oReg.GetValue("Codigo")
                         oDr("Imprime") = -1
                         If oReg.GetValue("QtdBarras") > "" Then oDr("Qtd") = oReg.GetValue("QtdBarras") Else oDr("Qtd") = 1
                         oDr("Agrupa") = 0
                         oDr("Unid") = oReg.GetValue("UnBarras")
                         oDr("Tipo") = 3
-                        oDados.LimpaAtiva(sArtigo)
+                        'Por o Outros Codigos de Barras a nao impirmir
+                        oDados.LimpaAtiva(oReg.GetValue("Codigo").ToString)
                         oDt.Rows.Add(oDr)
-                        oDados.GravarCodBarras(oDt, sArtigo, oReg.GetValue("Barras"))
+                        oDados.GravarCodBarras(oDt, oReg.GetValue("Codigo").ToString, oReg.GetValue("Barras"))
                     End If
                 End If
 
                 'Campos Livres CL05 e CL06
                 ss = False
-                oDt = oDados.LerCamposLivres(sArtigo)
+                oDt = oDados.LerCamposLivres(oReg.GetValue("Codigo").ToString)
                 If oDt.Rows.Count = 0 Then
                     ss = True
                     oDr = oDt.NewRow()
-                    oDr("Codigo") = sArtigo
-                    For Each sCl As String In {"Cl01", "Cl02", "Cl03", "Cl04", "Cl07", "Cl08", "Cl09", "Cl10"}
-                        oDr(sCl) = ""
-                    Next
+                    oDr("Codigo") = oReg.GetValue("Codigo").ToString
+                    oDr("Cl01") = ""
+                    oDr("Cl02") = ""
+                    oDr("Cl03") = ""
+                    oDr("Cl04") = ""
                     oDr("Cl05") = oReg.GetValue("CLA05").ToString
                     oDr("Cl06") = oReg.GetValue("CLA06").ToString
+                    oDr("Cl07") = ""
+                    oDr("Cl08") = ""
+                    oDr("Cl09") = ""
+                    oDr("Cl10") = ""
                     oDt.Rows.Add(oDr)
                 Else
                     If oReg.GetValue("CLA05") > "" Then oDt.Rows(0).Item("Cl05") = oReg.GetValue("CLA05").ToString : ss = True
                     If oReg.GetValue("CLA06") > "" Then oDt.Rows(0).Item("Cl06") = oReg.GetValue("CLA06").ToString : ss = True
                 End If
-                If ss Then oDados.GravarCamposLivres(oDt, sArtigo)
+                If ss Then oDados.GravarCamposLivres(oDt, oReg.GetValue("Codigo").ToString)
 
             End If
         Next

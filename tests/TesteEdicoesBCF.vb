@@ -32,8 +32,8 @@ Public Class TesteEdicoesBCF
         Assert.Contains("Importar Artigos Precos|Existem anomalias na importação!", d.Vistos)
         Assert.True(Controlo(f, "BtConf").Enabled)
         Confirmar(f)
-        Assert.Equal("42|Novo|NV|1|G1|-1|2.5000|FO|9.5000|1.0000|10.0000|11.0000|12.0000|7|UN|", Ler("erp_f",
-            "SELECT CONCAT_WS('|', NUMERO, NOME, ABREV, IVA, GRUPO, CTRSTOCK, PESO, FORNEC, PVPSIVA, STMIN, STMAX, PVALSIVA, PVP3_SEM_IVA, PRZENTVN, UNIDADEV, OBSERV) FROM Artigos WHERE CODIGO='N1'"))
+        Assert.Equal("42|5601|Novo|NV|1|G1|-1|2.5000|FO|9.5000|1.0000|10.0000|11.0000|12.0000|7|UN|", Ler("erp_f",
+            "SELECT CONCAT_WS('|', NUMERO, CODBARRA, NOME, ABREV, IVA, GRUPO, CTRSTOCK, PESO, FORNEC, PVPSIVA, STMIN, STMAX, PVALSIVA, PVP3_SEM_IVA, PRZENTVN, UNIDADEV, OBSERV) FROM Artigos WHERE CODIGO='N1'"))
         Assert.Equal("Renovado|OLD|3.0000|7.0000|8.0000", Ler("erp_f", "SELECT CONCAT_WS('|', NOME, ABREV, PESO, PVPSIVA, PVALSIVA) FROM Artigos WHERE CODIGO='F1'"))
         Assert.Equal("F1 2 8.0000|N1 2 11.0000|N1 3 12.0000", Ler("erp_f", "SELECT GROUP_CONCAT(CONCAT_WS(' ', ARTIGO, LINPRC, PVP) ORDER BY ARTIGO, LINPRC SEPARATOR '|') FROM Precos WHERE MOEDA='EUR'"))
         Assert.Equal("R-N1|4.5000|Novo", Ler("erp_f", "SELECT CONCAT_WS('|', REFART, PRPROX, DESCR) FROM AjudaCmp WHERE ARTIGO='N1' AND FORNECED='FO'"))
