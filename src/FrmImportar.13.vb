@@ -77,12 +77,12 @@ Partial Public Class FrmImportar
             Else
                 ' On update, a text field changes only when the cell has a non-empty value. Blank
                 ' cells keep what is stored.
-                If Not IsDBNull(oLinha.GetValue("Descr")) And oLinha.GetValue("Descr") > "" Then oDt.Rows(0).Item("Nome") = oLinha.GetValue("Descr").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Fornec")) And oLinha.GetValue("Fornec") > "" Then oDt.Rows(0).Item("Fornec") = oLinha.GetValue("Fornec").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Grupo")) And oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Fam")) And oLinha.GetValue("Fam") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Fam").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("SubFam")) And oLinha.GetValue("SubFam") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFam").ToString : ss = True
-                If oLinha.GetValue("Inativo") > "" Then oDt.Rows(0).Item("Inactivo") = oLinha.GetValue("Inativo").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("Descr")) AndAlso oLinha.GetValue("Descr") > "" Then oDt.Rows(0).Item("Nome") = oLinha.GetValue("Descr").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("Fornec")) AndAlso oLinha.GetValue("Fornec") > "" Then oDt.Rows(0).Item("Fornec") = oLinha.GetValue("Fornec").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("Grupo")) AndAlso oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("Fam")) AndAlso oLinha.GetValue("Fam") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Fam").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("SubFam")) AndAlso oLinha.GetValue("SubFam") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFam").ToString : ss = True
+                If oLinha.GetValue("Inativo").ToString > "" Then oDt.Rows(0).Item("Inactivo") = oLinha.GetValue("Inativo").ToString : ss = True
                 ' Prices and stock limits are replaced whenever the cell is not DBNull, unlike the
                 ' text fields above. A grid value of 0 therefore overwrites the stored value.
                 If Not IsDBNull(oLinha.GetValue("UltPCompra")) Then oDt.Rows(0).Item("UltPrCom") = oLinha.GetValue("UltPCompra").ToString : ss = True
@@ -133,8 +133,8 @@ Partial Public Class FrmImportar
                 Else
                     ' On an existing supplier reference, only the reference and description can
                     ' change. Its costs are never touched here.
-                    If Not IsDBNull(oLinha.GetValue("ACRef")) And oLinha.GetValue("ACRef") > "" Then oDt.Rows(0).Item("RefArt") = oLinha.GetValue("ACRef").ToString : ss = True
-                    If Not IsDBNull(oLinha.GetValue("ACDescr")) And oLinha.GetValue("ACDescr") > "" Then oDt.Rows(0).Item("Descr") = oLinha.GetValue("ACDescr").ToString : ss = True
+                    If Not IsDBNull(oLinha.GetValue("ACRef")) AndAlso oLinha.GetValue("ACRef") > "" Then oDt.Rows(0).Item("RefArt") = oLinha.GetValue("ACRef").ToString : ss = True
+                    If Not IsDBNull(oLinha.GetValue("ACDescr")) AndAlso oLinha.GetValue("ACDescr") > "" Then oDt.Rows(0).Item("Descr") = oLinha.GetValue("ACDescr").ToString : ss = True
                 End If
                 If ss Then oDados.GravarAjudaCompra(oDt, oLinha.GetValue("Artigo"), oLinha.GetValue("ACFornec"))
             End If
@@ -162,16 +162,16 @@ Partial Public Class FrmImportar
             Else
                 ' On an existing custom-field record, only non-empty cells overwrite what is
                 ' stored.
-                If Not IsDBNull(oLinha.GetValue("CLAssociado")) And oLinha.GetValue("CLAssociado") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CLAssociado").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLSubstituto")) And oLinha.GetValue("CLSubstituto") > "" Then oDt.Rows(0).Item("Cl02") = oLinha.GetValue("CLSubstituto").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLUDI")) And oLinha.GetValue("CLUDI") > "" Then oDt.Rows(0).Item("Cl03") = oLinha.GetValue("CLUDI").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLCDM")) And oLinha.GetValue("CLCDM") > "" Then oDt.Rows(0).Item("Cl04") = oLinha.GetValue("CLCDM").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLAESCULAP")) And oLinha.GetValue("CLAESCULAP") > "" Then oDt.Rows(0).Item("Cl06") = oLinha.GetValue("CLAESCULAP").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLNOPA")) And oLinha.GetValue("CLNOPA") > "" Then oDt.Rows(0).Item("Cl07") = oLinha.GetValue("CLNOPA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLNPDM")) And oLinha.GetValue("CLNPDM") > "" Then oDt.Rows(0).Item("Cl05") = oLinha.GetValue("CLNPDM").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLDataCriar")) And oLinha.GetValue("CLDataCriar") > "" Then oDt.Rows(0).Item("Cl08") = oLinha.GetValue("CLDataCriar").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLGarantia")) And oLinha.GetValue("CLGarantia") > "" Then oDt.Rows(0).Item("Cl09") = oLinha.GetValue("CLGarantia").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLMarca")) And oLinha.GetValue("CLMarca") > "" Then oDt.Rows(0).Item("Cl10") = oLinha.GetValue("CLMarca").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLAssociado")) AndAlso oLinha.GetValue("CLAssociado") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CLAssociado").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLSubstituto")) AndAlso oLinha.GetValue("CLSubstituto") > "" Then oDt.Rows(0).Item("Cl02") = oLinha.GetValue("CLSubstituto").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLUDI")) AndAlso oLinha.GetValue("CLUDI") > "" Then oDt.Rows(0).Item("Cl03") = oLinha.GetValue("CLUDI").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLCDM")) AndAlso oLinha.GetValue("CLCDM") > "" Then oDt.Rows(0).Item("Cl04") = oLinha.GetValue("CLCDM").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLAESCULAP")) AndAlso oLinha.GetValue("CLAESCULAP") > "" Then oDt.Rows(0).Item("Cl06") = oLinha.GetValue("CLAESCULAP").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLNOPA")) AndAlso oLinha.GetValue("CLNOPA") > "" Then oDt.Rows(0).Item("Cl07") = oLinha.GetValue("CLNOPA").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLNPDM")) AndAlso oLinha.GetValue("CLNPDM") > "" Then oDt.Rows(0).Item("Cl05") = oLinha.GetValue("CLNPDM").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLDataCriar")) AndAlso oLinha.GetValue("CLDataCriar") > "" Then oDt.Rows(0).Item("Cl08") = oLinha.GetValue("CLDataCriar").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLGarantia")) AndAlso oLinha.GetValue("CLGarantia") > "" Then oDt.Rows(0).Item("Cl09") = oLinha.GetValue("CLGarantia").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLMarca")) AndAlso oLinha.GetValue("CLMarca") > "" Then oDt.Rows(0).Item("Cl10") = oLinha.GetValue("CLMarca").ToString : ss = True
             End If
 
             If ss Then oDados.GravarCamposLivres(oDt, oLinha.GetValue("Artigo"))

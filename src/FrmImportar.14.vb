@@ -90,17 +90,17 @@ Partial Public Class FrmImportar
                 oDados.GravarArtigo(oDt, oReg.GetValue("Artigo").ToString)
             Else 'Artigo Existe
                 'Nome
-                If Not IsDBNull(oReg.GetValue("Descr")) And oReg.GetValue("Descr") > "" Then
+                If Not IsDBNull(oReg.GetValue("Descr")) AndAlso oReg.GetValue("Descr") > "" Then
                     oDt.Rows(0)("Nome") = oReg.GetValue("Descr").ToString
                     lArtigo = True
                 End If
                 'Grupo
-                If Not IsDBNull(oReg.GetValue("Grupo")) And oReg.GetValue("Grupo") > "" Then
+                If Not IsDBNull(oReg.GetValue("Grupo")) AndAlso oReg.GetValue("Grupo") > "" Then
                     oDt.Rows(0)("Grupo") = oReg.GetValue("Grupo").ToString
                     lArtigo = True
                 End If
                 'Familia
-                If Not IsDBNull(oReg.GetValue("Familia")) And oReg.GetValue("Familia") > "" Then
+                If Not IsDBNull(oReg.GetValue("Familia")) AndAlso oReg.GetValue("Familia") > "" Then
                     oDt.Rows(0)("Familia") = oReg.GetValue("Familia").ToString
                     lArtigo = True
                 End If
@@ -111,7 +111,7 @@ Partial Public Class FrmImportar
                     lArtigo = True
                 End If
                 'Unidades
-                If Not IsDBNull(oReg.GetValue("Unidade")) And oReg.GetValue("Unidade") > "" Then
+                If Not IsDBNull(oReg.GetValue("Unidade")) AndAlso oReg.GetValue("Unidade") > "" Then
                     oDt.Rows(0)("UnidadeV") = oReg.GetValue("Unidade").ToString
                     oDt.Rows(0)("UnBase") = oReg.GetValue("Unidade").ToString
                     oDt.Rows(0)("UnCmp") = oReg.GetValue("Unidade").ToString
@@ -119,7 +119,7 @@ Partial Public Class FrmImportar
                     lArtigo = True
                 End If
                 'Codigo Barras
-                If Not IsDBNull(oReg.GetValue("Barras")) And oReg.GetValue("Barras") > "" Then
+                If Not IsDBNull(oReg.GetValue("Barras")) AndAlso oReg.GetValue("Barras") > "" Then
                     oDt.Rows(0)("CodBarra") = oReg.GetValue("Barras").ToString
                     lArtigo = True
                 End If
@@ -132,7 +132,7 @@ Partial Public Class FrmImportar
 
             ' Barcode registration runs for new and existing items alike, after the item itself
             ' has been saved.
-            If Not IsDBNull(oReg.GetValue("Barras")) And oReg.GetValue("Barras") > "" Then
+            If Not IsDBNull(oReg.GetValue("Barras")) AndAlso oReg.GetValue("Barras") > "" Then
                 'Ler Codigos de Barras
                 oDt = oDados.LerCodBarras(oReg.GetValue("Artigo").ToString, oReg.GetValue("Barras").ToString)
                 ' A barcode already linked to this item is not added again.

@@ -30,11 +30,11 @@ Partial Public Class FrmImportar
                     Actualiza = False
                     ' A null or blank grid value clears Grupo to an empty string rather than
                     ' keeping the value on file, and Familia and SubFamil behave the same way.
-                    If Not IsDBNull(oLinha.GetValue("Grupo")) And oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString Else oDt.Rows(0).Item("Grupo") = ""
+                    If Not IsDBNull(oLinha.GetValue("Grupo")) AndAlso oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString Else oDt.Rows(0).Item("Grupo") = ""
                     Actualiza = True
-                    If Not IsDBNull(oLinha.GetValue("Familia")) And oLinha.GetValue("Familia") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Familia").ToString Else oDt.Rows(0).Item("Familia") = ""
+                    If Not IsDBNull(oLinha.GetValue("Familia")) AndAlso oLinha.GetValue("Familia") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Familia").ToString Else oDt.Rows(0).Item("Familia") = ""
                     Actualiza = True
-                    If Not IsDBNull(oLinha.GetValue("SubFamilia")) And oLinha.GetValue("SubFamilia") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFamilia").ToString Else oDt.Rows(0).Item("SubFamil") = ""
+                    If Not IsDBNull(oLinha.GetValue("SubFamilia")) AndAlso oLinha.GetValue("SubFamilia") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFamilia").ToString Else oDt.Rows(0).Item("SubFamil") = ""
                     Actualiza = True
                     ' Actualiza is always True by this point, so the item record is updated for
                     ' every row that reaches here.
@@ -62,16 +62,16 @@ Partial Public Class FrmImportar
                         ' When a record exists, only non-blank grid values overwrite it, and it is
                         ' saved only if at least one field changed.
                         Actualiza = False
-                        If Not IsDBNull(oLinha.GetValue("CL01")) And oLinha.GetValue("CL01") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CL01").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL02")) And oLinha.GetValue("CL02") > "" Then oDt.Rows(0).Item("CL02") = oLinha.GetValue("CL02").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL03")) And oLinha.GetValue("CL03") > "" Then oDt.Rows(0).Item("CL03") = oLinha.GetValue("CL03").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL04")) And oLinha.GetValue("CL04") > "" Then oDt.Rows(0).Item("CL04") = oLinha.GetValue("CL04").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL05")) And oLinha.GetValue("CL05") > "" Then oDt.Rows(0).Item("CL05") = oLinha.GetValue("CL05").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL06")) And oLinha.GetValue("CL06") > "" Then oDt.Rows(0).Item("CL06") = oLinha.GetValue("CL06").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL07")) And oLinha.GetValue("CL07") > "" Then oDt.Rows(0).Item("CL07") = oLinha.GetValue("CL07").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL08")) And oLinha.GetValue("CL08") > "" Then oDt.Rows(0).Item("CL08") = oLinha.GetValue("CL08").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("Cl09")) And oLinha.GetValue("CL09") > "" Then oDt.Rows(0).Item("CL09") = oLinha.GetValue("CL09").ToString : Actualiza = True
-                        If Not IsDBNull(oLinha.GetValue("CL10")) And oLinha.GetValue("CL10") > "" Then oDt.Rows(0).Item("CL10") = oLinha.GetValue("CL10").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL01")) AndAlso oLinha.GetValue("CL01") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CL01").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL02")) AndAlso oLinha.GetValue("CL02") > "" Then oDt.Rows(0).Item("CL02") = oLinha.GetValue("CL02").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL03")) AndAlso oLinha.GetValue("CL03") > "" Then oDt.Rows(0).Item("CL03") = oLinha.GetValue("CL03").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL04")) AndAlso oLinha.GetValue("CL04") > "" Then oDt.Rows(0).Item("CL04") = oLinha.GetValue("CL04").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL05")) AndAlso oLinha.GetValue("CL05") > "" Then oDt.Rows(0).Item("CL05") = oLinha.GetValue("CL05").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL06")) AndAlso oLinha.GetValue("CL06") > "" Then oDt.Rows(0).Item("CL06") = oLinha.GetValue("CL06").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL07")) AndAlso oLinha.GetValue("CL07") > "" Then oDt.Rows(0).Item("CL07") = oLinha.GetValue("CL07").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL08")) AndAlso oLinha.GetValue("CL08") > "" Then oDt.Rows(0).Item("CL08") = oLinha.GetValue("CL08").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("Cl09")) AndAlso oLinha.GetValue("CL09") > "" Then oDt.Rows(0).Item("CL09") = oLinha.GetValue("CL09").ToString : Actualiza = True
+                        If Not IsDBNull(oLinha.GetValue("CL10")) AndAlso oLinha.GetValue("CL10") > "" Then oDt.Rows(0).Item("CL10") = oLinha.GetValue("CL10").ToString : Actualiza = True
                     End If
 
                     ' The save must happen here because oDt is reused for the account reads below.
@@ -79,8 +79,8 @@ Partial Public Class FrmImportar
                     ' Accounts are written only when Exercicio is filled. Each of the three
                     ' accounts is independent, and a blank one leaves its stored setting
                     ' untouched.
-                    If Not IsDBNull(oLinha.GetValue("Exercicio")) And oLinha.GetValue("Exercicio") > "" Then
-                        If Not IsDBNull(oLinha.GetValue("ContaInv")) And oLinha.GetValue("ContaInv") > "" Then
+                    If Not IsDBNull(oLinha.GetValue("Exercicio")) AndAlso oLinha.GetValue("Exercicio") > "" Then
+                        If Not IsDBNull(oLinha.GetValue("ContaInv")) AndAlso oLinha.GetValue("ContaInv") > "" Then
                             ' The lookup key is item, year, field number and entity 8. Field 34
                             ' carries ContaInv, 62 ContaVendas and 63 ContaCompras, and the same
                             ' number must be passed to LerParamCTB, the new row and
@@ -103,7 +103,7 @@ Partial Public Class FrmImportar
                             End If
                             oDados.GravarParamCTB(oDt, oLinha.GetValue("Artigo"), TransformaEmInteiro(oLinha.GetValue("Exercicio")), 34, 8)
                         End If
-                        If Not IsDBNull(oLinha.GetValue("ContaVendas")) And oLinha.GetValue("ContaVendas") > "" Then
+                        If Not IsDBNull(oLinha.GetValue("ContaVendas")) AndAlso oLinha.GetValue("ContaVendas") > "" Then
                             oDt = oDados.LerParamCTB(oLinha.GetValue("Artigo").ToString, TransformaEmInteiro(oLinha.GetValue("Exercicio")), 62, 8)
                             If oDt.Rows.Count = 0 Then
                                 Dim _Linha As DataRow = oDt.NewRow
@@ -120,7 +120,7 @@ Partial Public Class FrmImportar
                             End If
                             oDados.GravarParamCTB(oDt, oLinha.GetValue("Artigo"), TransformaEmInteiro(oLinha.GetValue("Exercicio")), 62, 8)
                         End If
-                        If Not IsDBNull(oLinha.GetValue("ContaCompras")) And oLinha.GetValue("ContaCompras") > "" Then
+                        If Not IsDBNull(oLinha.GetValue("ContaCompras")) AndAlso oLinha.GetValue("ContaCompras") > "" Then
                             oDt = oDados.LerParamCTB(oLinha.GetValue("Artigo").ToString, TransformaEmInteiro(oLinha.GetValue("Exercicio")), 63, 8)
                             If oDt.Rows.Count = 0 Then
                                 Dim _Linha As DataRow = oDt.NewRow

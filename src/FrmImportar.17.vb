@@ -220,14 +220,14 @@ Partial Public Class FrmImportar
     Private Sub Bt_Excel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_Excel.Click
         Dim sFicheiro As String
         sFicheiro = OpenFile_Excel()
-        ' ".xlsx" is added unless the name splits on "." into exactly two parts ending in XLS or
-        ' XLSX, in any case. "C:\a.b\lista" has three parts, so it gets ".xlsx".
+        ' ".xlsx" is added unless the name's last part after a "." is XLS or XLSX, in any case.
+        ' "C:\a.b\lista" ends in "b\lista", so it gets ".xlsx".
         Dim DescisaoFich() As String = Split(sFicheiro, ".")
         Try
             'Inserir extensao
             If sFicheiro <> "" Then
-                If UBound(DescisaoFich) = 1 Then
-                    If UCase(DescisaoFich(1)) = "XLS" Or UCase(DescisaoFich(1)) = "XLSX" Then
+                If UBound(DescisaoFich) >= 1 Then
+                    If UCase(DescisaoFich(UBound(DescisaoFich))) = "XLS" Or UCase(DescisaoFich(UBound(DescisaoFich))) = "XLSX" Then
 
                     Else
                         sFicheiro = sFicheiro & ".xlsx"
@@ -249,6 +249,7 @@ Partial Public Class FrmImportar
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, sNomeAplicacao)
+            Grid.TopLevelGroupOptions.ShowFilterBar = True
         End Try
     End Sub
 

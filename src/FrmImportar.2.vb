@@ -128,8 +128,8 @@ Partial Public Class FrmImportar
             If f <> "" Then
                 Tb_Folder.Text = f
                 AbrirExcel(f, bSaiSeErrado)
-                ' AbrirExcel sets this to False only when the required sheet is missing. That case
-                ' has already shown its own message.
+                ' AbrirExcel sets this to False when the required sheet is missing or the sheet
+                ' can't be read. Both cases have already shown their own message.
                 If bSaiSeErrado Then
                     If dtExcel.Rows.Count > 0 Then
                         CarregaGrelha()
@@ -223,6 +223,7 @@ Partial Public Class FrmImportar
 
         Catch ex As Exception
             MsgBox(ex.Message, vbCritical, "Importar Artigos Precos")
+            bOk = False
             Tb_Folder.Text = ""
             Bt_Folder.Select()
         End Try
@@ -689,9 +690,9 @@ Partial Public Class FrmImportar
                     iMes = TransformaEmInteiro(Mid(Row(3), 4, 2))
                     iDia = TransformaEmInteiro(Mid(Row(3), 1, 2))
 
-                    ' The year must be 2020 or later, the month 1 to 12 and the day 1 to 31,
-                    ' whatever the month.
-                    If iAno >= 2020 And iMes > 0 And iMes <= 12 And iDia > 0 And iDia <= 31 Then
+                    ' The year must be 2020 or later, the month 1 to 12 and the day one that the
+                    ' month has.
+                    If iAno >= 2020 AndAlso iMes > 0 AndAlso iMes <= 12 AndAlso iDia > 0 AndAlso iDia <= Date.DaysInMonth(iAno, iMes) Then
                     Else
                         bTudoOk = False
                         EMD = 2

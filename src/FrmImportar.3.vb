@@ -182,8 +182,8 @@ Partial Public Class FrmImportar
 
                         ' The date is read as dd/mm/yyyy text by position, e.g. "05/03/2021" gives
                         ' Dia 5, Mes 3, Ano 2021. Years before 2020 and impossible day or month
-                        ' numbers are rejected, but day 31 is accepted for any month.
-                        If Ano >= 2020 And Mes > 0 And Mes <= 12 And Dia > 0 And Dia <= 31 Then
+                        ' numbers are rejected, as is a day that the month does not have.
+                        If Ano >= 2020 AndAlso Mes > 0 AndAlso Mes <= 12 AndAlso Dia > 0 AndAlso Dia <= Date.DaysInMonth(Ano, Mes) Then
                         Else
                             bTudoOk = False
                             ' Existe 2 marks a date error. A later group or family check can still

@@ -329,7 +329,7 @@ Partial Public Class FrmImportar
 
                     LinhaNova("EXISTE") = Existe
                     If Existe > 0 Then
-                        LinhaNova("Erro") = "Erro"
+                        LinhaNova("Erro") = MensagemErro
                     Else
                         LinhaNova("Erro") = ""
                     End If

@@ -147,8 +147,8 @@ Partial Public Class FrmImportar
                         iAno16 = TransformaEmInteiro(Mid(dr16.Item(9), 7, 4))
                         iMes16 = TransformaEmInteiro(Mid(dr16.Item(9), 4, 2))
                         iDia16 = TransformaEmInteiro(Mid(dr16.Item(9), 1, 2))
-                        ' Accepts years from 2020 on, months 1 to 12 and days 1 to 31.
-                        If iAno16 >= 2020 And iMes16 > 0 And iMes16 <= 12 And iDia16 > 0 And iDia16 <= 31 Then
+                        ' Accepts years from 2020 on, months 1 to 12 and the days that the month has.
+                        If iAno16 >= 2020 AndAlso iMes16 > 0 AndAlso iMes16 <= 12 AndAlso iDia16 > 0 AndAlso iDia16 <= Date.DaysInMonth(iAno16, iMes16) Then
                         Else
                             bTudoOk = False
                             ' This overwrites any earlier 1, so a row with a date error always

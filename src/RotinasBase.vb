@@ -27,7 +27,7 @@ Module RotinasBase
         Return retorno
     End Function
 
-    Public Function TransformaEmLong(ByRef anything As Object) As Integer
+    Public Function TransformaEmLong(ByRef anything As Object) As Long
         Dim retorno As Long = 0
         Try
             retorno = Convert.ToInt64(anything)

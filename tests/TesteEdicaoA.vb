@@ -33,8 +33,9 @@ Public Class TesteEdicaoA
                                   {"A1", "EUR", 1, "2024-03-05", 1, 1},
                                   {"A1", "EUR", 7, "05-03-2024", 1, 1},
                                   {"A1", "EUR", 1, "05-03-2024", "caro", 1},
-                                  {"A1", "EUR", 1, "05-13-2024", 1, 1}))
-        Assert.Equal({"Artigo não existente!", "Artigo errado!", "Data errada!", "Linha de Preços não existe!", "Preço errado!", "Data errada!"},
+                                  {"A1", "EUR", 1, "05-13-2024", 1, 1},
+                                  {"A1", "EUR", 1, "31-02-2024", 1, 1}))
+        Assert.Equal({"Artigo não existente!", "Artigo errado!", "Data errada!", "Linha de Preços não existe!", "Preço errado!", "Data errada!", "Data errada!"},
                      Registos(f).Select(Function(r) CStr(r.GetValue("Descr"))))
         Assert.All(Registos(f), Sub(r) Assert.NotEqual("0", r.GetValue("Existe")))
         Assert.Equal("A12345678901234", Registos(f)(1).GetValue("Artigo"))

@@ -53,7 +53,7 @@ Public Class TesteEdicoesBCF
         Dim f = Abrir("B", "TesteB")
         Importar(f, Folha("B", Cabecalho(29),
                           Linha(29, 1, "N1", 2, "Novo", 3, "FO", 4, "FA", 5, "REF-N1", 6, "Ajuda", 9, 9.5, 13, 2, 15, "assoc", 21, "npdm", 22, "05/03/2021", 28, "G1"),
-                          Linha(29, 1, "B1", 2, "Renovado", 9, 7, 19, "aesc")))
+                          Linha(29, 1, "B1", 2, "Renovado", 9, 7, 19, "aesc", 27, 1)))
         Assert.True(Controlo(f, "BtConf").Enabled)
         Confirmar(f)
         Assert.Equal("42|42|Novo|FO|G1|9.5000|2.0000|0.0000|UN|do defeito", Ler("erp_b",
@@ -77,9 +77,10 @@ Public Class TesteEdicoesBCF
                                   Linha(29, 1, "B5", 28, "GX"),
                                   Linha(29, 1, "B6", 28, "G1", 25, "FX"),
                                   Linha(29, 1, "B7", 28, "G1", 25, "F1", 26, "SX"),
-                                  Linha(29, 1, "B8", 2, "Certo", 28, "G1", 25, "F1")))
+                                  Linha(29, 1, "B8", 2, "Certo", 28, "G1", 25, "F1"),
+                                  Linha(29, 1, "B9", 22, "31/02/2021")))
         Assert.Equal({"Artigo errado!", "Fornecedor não existente!", "Fornecedor Ajuda Compra não existente!", "Data criação CL errada!",
-                      "Grupo não existente!", "Grupo/Família não existente!", "Grupo/Família/SubFamília não existente!", "Certo"},
+                      "Grupo não existente!", "Grupo/Família não existente!", "Grupo/Família/SubFamília não existente!", "Certo", "Data criação CL errada!"},
                      Registos(f).Select(Function(r) CStr(r.GetValue("Descr"))))
         Assert.Contains("Importar Artigos Precos|Existem anomalias na importação!", d.Vistos)
         Assert.False(Controlo(f, "BtConf").Enabled)

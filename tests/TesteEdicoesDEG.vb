@@ -54,7 +54,7 @@ Public Class TesteEdicoesDEG
                                   {"G1", "GR", "FA", "SF", Nothing, "novo", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "nove", Nothing, 2024, "321", "712", Nothing},
                                   {"G2", "GR", Nothing, Nothing, "a", Nothing, "c", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing},
                                   {"G3", "GX", "FX", Nothing}))
-        Assert.Equal("1 Erro", Registos(f)(2).GetValue("Existe") & " " & Registos(f)(2).GetValue("Erro"))
+        Assert.Equal("1 Grupo/Família não existente!", Registos(f)(2).GetValue("Existe") & " " & Registos(f)(2).GetValue("Erro"))
         Assert.Contains("Importar Artigos Precos|Existem anomalias na importação!", d.Vistos)
         Assert.True(Controlo(f, "BtConf").Enabled)
         Confirmar(f)

@@ -38,10 +38,12 @@ Public Class TesteEdicoesIJ
         Dim f = Abrir("I", "TesteI")
         Dim d = Importar(f, Folha("I", CabecalhoI,
                                   {"E1", "GX", Nothing, Nothing, "Erro", 1, Nothing, Nothing, "FX", "15/03/2019", 0, Nothing, Nothing, Nothing, Nothing, "MX", Nothing, Nothing, Nothing, "FX"},
-                                  {"E2", "G1", "FAM", Nothing, "Erro", 1, Nothing, Nothing, Nothing, Nothing, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}))
+                                  {"E2", "G1", "FAM", Nothing, "Erro", 1, Nothing, Nothing, Nothing, Nothing, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing},
+                                  {"E3", Nothing, Nothing, Nothing, "Erro", 1, Nothing, Nothing, Nothing, "31/02/2024", 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}))
         Assert.Equal("Fornecedor não existente;Armazém não existente;Grupo não existente;Fornecedor Ajuda não existente;DataPr errada", Registos(f)(0).GetValue("Descr"))
         Assert.Equal("2", Registos(f)(0).GetValue("Existe"))
         Assert.Equal("Grupo/Família não existente;", Registos(f)(1).GetValue("Descr"))
+        Assert.Equal("2 DataPr errada", Registos(f)(2).GetValue("Existe") & " " & Registos(f)(2).GetValue("Descr"))
         Assert.Contains("Importar Artigos Precos|Existem anomalias na importação!", d.Vistos)
         Assert.False(Controlo(f, "BtConf").Enabled)
     End Sub
