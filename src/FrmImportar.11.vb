@@ -4,10 +4,8 @@ Imports System.data.OleDb
 Imports System.Net.Mail
 
 Imports Syncfusion.Windows.Forms.Grid
-Imports Syncfusion.GridConverter
 Imports Syncfusion.GridHelperClasses
 Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports Syncfusion.XlsIO.Implementation
 Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms
 

@@ -81,8 +81,6 @@ Partial Public Class FrmImportar
         Dim oRecord As Record
         Dim tabela As DataTable
         Dim i, a As Short
-        Dim Novo_Registo As Boolean = True
-        Dim UpdateFlag As Boolean = False
 
         ' Lê a linha da grelha
         ' Actualiza / Introduz a linha no SQL
@@ -93,7 +91,6 @@ Partial Public Class FrmImportar
 
         For a = 0 To i
 
-            UpdateFlag = False
             oRecord = Grid.Table.Records.Item(a)
 
             tabela = oDados.LerArtigo(oRecord.GetValue("Artigo"))
@@ -102,37 +99,29 @@ Partial Public Class FrmImportar
                 ' A blank (DBNull) cell leaves that stored value unchanged.
                 If Not IsDBNull(oRecord.GetValue("StkMin")) Then
                     tabela.Rows(0).Item("StMin") = oRecord.GetValue("StkMin").ToString()
-                    UpdateFlag = True
                 End If
                 If Not IsDBNull(oRecord.GetValue("DiasStkMin")) Then
                     tabela.Rows(0).Item("DiasSkRs") = oRecord.GetValue("DiasStkMin").ToString()
-                    UpdateFlag = True
                 End If
                 If Not IsDBNull(oRecord.GetValue("PontoEnc")) Then
                     tabela.Rows(0).Item("PontoEnc") = oRecord.GetValue("PontoEnc").ToString()
-                    UpdateFlag = True
                 End If
                 If Not IsDBNull(oRecord.GetValue("DiasPontoEnc")) Then
                     tabela.Rows(0).Item("DiasPEnc") = oRecord.GetValue("DiasPontoEnc").ToString()
-                    UpdateFlag = True
                 End If
                 If Not IsDBNull(oRecord.GetValue("StkMax")) Then
                     tabela.Rows(0).Item("StMax") = oRecord.GetValue("StkMax").ToString()
-                    UpdateFlag = True
                 End If
                 If Not IsDBNull(oRecord.GetValue("DiasStkMax")) Then
                     tabela.Rows(0).Item("DiasSkMx") = oRecord.GetValue("DiasStkMax").ToString()
-                    UpdateFlag = True
                 End If
 
                 If Not IsDBNull(oRecord.GetValue("QtdMinEnc")) Then
                     tabela.Rows(0).Item("QtdMinEn") = oRecord.GetValue("QtdMinEnc").ToString()
-                    UpdateFlag = True
                 End If
 
                 If Not IsDBNull(oRecord.GetValue("QtdMinApr")) Then
                     tabela.Rows(0).Item("QtMinCom") = oRecord.GetValue("QtdMinApr").ToString()
-                    UpdateFlag = True
                 End If
 
             End If

@@ -13,7 +13,6 @@ Partial Public Class FrmImportar
         Dim oLinha As Syncfusion.Grouping.Record
         Dim oDt, oDtL As DataTable
         Dim i, iC As Long
-        Dim bNovo As Boolean = True
         Dim ss As Boolean = False
 
         ' The default article is checked before any row is read. If it is missing, nothing is

@@ -13,7 +13,6 @@ Partial Public Class FrmImportar
         Dim oDc As DataColumn
         Dim i As Long
         Dim imax As Long
-        Dim lExiste As Boolean = True
         Dim dtDefeito As System.Data.DataTable
         Dim lArtigo As Boolean = False
         Dim Numero As Long

@@ -1,5 +1,4 @@
 Imports System.Data.OleDb
-Imports ADODB
 Imports Syncfusion
 Imports Syncfusion.Windows
 Imports Syncfusion.Windows.Forms
@@ -7,15 +6,10 @@ Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.Drawing
 Imports Syncfusion.GridHelperClasses
-Imports Syncfusion.GridHelperClasses.Windows
-Imports Syncfusion.GridHelperClasses.GridUtil
 Imports Syncfusion.Grouping
 
 Imports Syncfusion.XlsIO
 
-Imports Syncfusion.Windows.Forms.Grid.Grouping.GroupingStyleResource
-Imports ImportarArtigosPrecos.Cl_Global
-Imports Syncfusion.Windows.Tools.Controls
 Imports System.Drawing.Imaging
 
 
@@ -33,7 +27,6 @@ Partial Public Class FrmImportar
 
         Dim N As Long
         Dim NumReg As Long
-        Dim GravaTabela As Boolean = True
         Dim oTabArtRef As System.Data.DataTable
         Dim NovoNumero As Long
         Dim Gravar As Boolean = False

@@ -624,7 +624,6 @@ Partial Public Class FrmImportar
 
         Dim Dt As DataTable
         Dim NewRow As DataRow
-        Dim iEntra As Short = 1
         Dim sMotivo As String = ""
         Dim EMD As String
 

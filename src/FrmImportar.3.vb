@@ -2,9 +2,7 @@ Imports System.Runtime.InteropServices
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.GridHelperClasses
 Imports Syncfusion.Windows.Forms.Grid
-Imports Syncfusion.Windows.Forms.Tools
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement.ProgressBar
-Imports Syncfusion.Windows.Forms.ScrollBar
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
@@ -31,7 +29,6 @@ Partial Public Class FrmImportar
 
         Dim dt As DataTable
 
-        Dim No_Of_Lines As Short = 1
 
         Dim nCont As Int64
         Dim Mensagem As String = ""
@@ -120,7 +117,6 @@ Partial Public Class FrmImportar
 
         Dim dt As DataTable
 
-        Dim No_Of_Lines As Short = 1
 
         Dim nCont As Int64
         Dim Mensagem As String = ""

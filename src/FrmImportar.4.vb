@@ -1,5 +1,3 @@
-Imports Syncfusion.GridConverter
-Imports Syncfusion.Grid
 Imports System.Drawing.Printing
 Imports Syncfusion.Grouping
 
@@ -18,7 +16,6 @@ Partial Public Class FrmImportar
     ''' </summary>
     Public Sub PreencheExcel_ABA()
         Dim dt As DataTable
-        Dim linha As Short = 1
 
         Dim MensagemErro As String = ""
         Dim Existe As String
@@ -26,7 +23,6 @@ Partial Public Class FrmImportar
 
         Dim nivelInLoop As Long = -1
         bTudoOk = True
-        Dim Codigo As String
 
         Dim LinhaNova As DataRow
 
@@ -230,7 +226,6 @@ Partial Public Class FrmImportar
     ''' </summary>
     Public Sub PreencheExcel_Zenrilio()
         Dim dt As DataTable
-        Dim linha As Short = 1
 
         Dim MensagemErro As String = ""
         Dim Existe As String
@@ -238,7 +233,6 @@ Partial Public Class FrmImportar
 
         Dim nivelInLoop As Long = -1
         bTudoOk = True
-        Dim Codigo As String
 
         Dim LinhaNova As DataRow
 

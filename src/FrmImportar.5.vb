@@ -11,7 +11,6 @@ Partial Public Class FrmImportar
 
     Sub PreencheExcel_GALRONIX()
         Dim dt As DataTable
-        Dim iStatus As Int16 = 1
         Dim sDescr = ""
         Dim sExiste As String
         Dim iAno16, iMes16, iDia16 As Int16

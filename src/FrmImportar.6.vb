@@ -1,20 +1,14 @@
 Imports System.Data.SqlClient
-Imports ADODB
 Imports System.Data
 Imports System.Data.OleDb
 Imports Geral
 Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms.Grid
 Imports System.Windows.Forms
-Imports Syncfusion.WinDraw.Gdip
 Imports Syncfusion.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports System.Drawing
 Imports Syncfusion.XlsIO
-Imports GeralWin
-Imports ImportarArtigosPrecos.DataConversion
-Imports BaseDados.AcessoDados
-Imports BaseDados.UserIo
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

@@ -1,8 +1,6 @@
 Imports System.Math
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
-Imports GestaoLicenças
-Imports Syncfusion.XlsIO.Implementation
 Imports Syncfusion.XlsIO
 Imports System.Drawing
 Imports Syncfusion.Windows.Forms.Grid

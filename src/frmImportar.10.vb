@@ -1,7 +1,3 @@
-Imports Syncfusion.Net
-Imports Syncfusion.Grid
-Imports Syncfusion.Grid.Base
-Imports Syncfusion.Grid.Grouping
 Imports Syncfusion.XlsIO
 
 Imports Syncfusion.Drawing
