@@ -25,7 +25,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = N'" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -38,7 +38,7 @@ Public Class Cl_Dados
         ' iLinha is an Int16 and is placed unquoted, so no escaping is needed here.
         stSQL = "Select * from LinPrc where Linha=" & iLinha & " "
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -54,7 +54,7 @@ Public Class Cl_Dados
 
         stSQL = "Select * from Precos where Artigo='" & TextoSQL(sArt) & "' and Moeda='" & TextoSQL(sMoeda) & "' and LinPrc=" & iLinha & " "
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -110,7 +110,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -124,7 +124,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = N'" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -138,7 +138,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = N'" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -157,7 +157,7 @@ Public Class Cl_Dados
         stSQL += " WHERE (Codigo = N'" & TextoSQL(sCodigo) & "')"
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado
@@ -175,7 +175,7 @@ Public Class Cl_Dados
         stSQL += " From Artigos"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -195,7 +195,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Artigo = N'" & TextoSQL(sArt) & "' and Forneced= N'" & TextoSQL(sForn) & "'"
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado
@@ -209,7 +209,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Artigo = N'" & TextoSQL(sArt) & "' and Forneced= N'" & TextoSQL(sForn) & "'"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -226,7 +226,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = N'" & TextoSQL(sArt) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -244,7 +244,7 @@ Public Class Cl_Dados
         stSQL += " WHERE CL09 = N'" & TextoSQL(sTemp) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -262,7 +262,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = N'" & TextoSQL(sArt) & "' "
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado
@@ -301,7 +301,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -316,7 +316,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Cod = N'" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -335,7 +335,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Cod = N'" & TextoSQL(sFam) & "' and Grupo='" & TextoSQL(sGrp) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -352,7 +352,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Cod = N'" & TextoSQL(sSubFam) & "' and Grupo='" & TextoSQL(sGrp) & "'  and Familia='" & TextoSQL(sFam) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -366,7 +366,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Cod = N'" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -400,7 +400,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -420,7 +420,7 @@ Public Class Cl_Dados
         StSQL += " WHERE Codigo = N'" & TextoSQL(sBarras) & "' and Artigo='" & TextoSQL(sCodigo) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(StSQL)
         cAcesso = Nothing
         Return stResultado
@@ -437,7 +437,7 @@ Public Class Cl_Dados
         stSQL += " WHERE (Codigo = N'" & TextoSQL(sBarras) & "') and Artigo='" & TextoSQL(sCodigo) & "'  "
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado
@@ -458,7 +458,7 @@ Public Class Cl_Dados
         myListaSQL.Add(stSQL)
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -474,7 +474,7 @@ Public Class Cl_Dados
         stSQL += " From Empresa"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -490,7 +490,7 @@ Public Class Cl_Dados
         stSQL += " From ParamApl"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -506,7 +506,7 @@ Public Class Cl_Dados
         StSQL += " WHERE Codigo = N'" & TextoSQL(sBarras) & "' and Imprime=-1 "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(StSQL)
         cAcesso = Nothing
         Return stResultado
@@ -530,7 +530,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -554,7 +554,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -575,7 +575,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -594,7 +594,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Codigo = '" & TextoSQL(sRegIva) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -624,7 +624,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -643,7 +643,7 @@ Public Class Cl_Dados
         stSQL += " WHERE RefArt = N'" & TextoSQL(sRefArt) & "' and Forneced= N'" & TextoSQL(sForn) & "'"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -693,7 +693,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -718,7 +718,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -750,7 +750,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -770,7 +770,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Entidade=" & iEntidade & " " & " and Chave1 = '" & TextoSQL(sArt) & "' and Exercicio=" & iExer & " and Campo=" & iCampo & " "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -788,7 +788,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Entidade=" & iEntidade & " " & " and Chave1 = '" & TextoSQL(sArt) & "' and Exercicio=" & iExer & " and Campo=" & iCampo & " "
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado
@@ -803,7 +803,7 @@ Public Class Cl_Dados
         stSQL += " WHERE  Artigo = '" & TextoSQL(sArt) & "' and Moeda='" & TextoSQL(sMoeda) & "' and LinPrc=" & iLinha & " "
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -828,7 +828,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -858,7 +858,7 @@ Public Class Cl_Dados
         Next
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.ExecutaSqlEmTransacao(myListaSQL)
         cAcessoDados = Nothing
         Return bResultado
@@ -876,7 +876,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Artigo = N'" & TextoSQL(sArt) & "' and Armazem= N'" & TextoSQL(sArm) & "'"
 
         Dim cAcesso As New Geral.AcessoDados()
-        cAcesso.ConectionString = mySession.ConnectionString.ToString()
+        cAcesso.ConectionString = mySession.ConnectionString
         stResultado = cAcesso.DataTable_Get(stSQL)
         cAcesso = Nothing
         Return stResultado
@@ -894,7 +894,7 @@ Public Class Cl_Dados
         stSQL += " WHERE Artigo = N'" & TextoSQL(sArt) & "' and Armazem= N'" & TextoSQL(sArm) & "'"
 
         Dim cAcessoDados As New Geral.AcessoDados
-        cAcessoDados.ConectionString = mySession.ConnectionString.ToString()
+        cAcessoDados.ConectionString = mySession.ConnectionString
         bResultado = cAcessoDados.DataTable_Set(dtIn, stSQL)
 
         Return bResultado

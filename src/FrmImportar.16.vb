@@ -82,11 +82,11 @@ Partial Public Class FrmImportar
                                     Select Case MyCol.ColumnName
                                         Case UCase("Codigo") : RowX("Codigo") = oRecordex.GetValue("Artigo").ToString()
                                         Case UCase("Numero") : RowX("Numero") = NovoNumero
-                                        Case UCase("Nome") : RowX("Nome") = Replace(TransformaEmString(oRecordex.GetValue("Descr").ToString()), "'", "''")
-                                        Case UCase("Grupo") : RowX("Grupo") = TransformaEmString(oRecordex.GetValue("Grupo").ToString())
-                                        Case UCase("Familia") : RowX("Familia") = TransformaEmString(oRecordex.GetValue("Familia").ToString())
-                                        Case UCase("SubFamil") : RowX("SubFamil") = TransformaEmString(oRecordex.GetValue("SubFamilia").ToString())
-                                        Case UCase("Fornec") : RowX("Fornec") = TransformaEmString(oRecordex.GetValue("Forn").ToString())
+                                        Case UCase("Nome") : RowX("Nome") = Replace(oRecordex.GetValue("Descr").ToString(), "'", "''")
+                                        Case UCase("Grupo") : RowX("Grupo") = oRecordex.GetValue("Grupo").ToString()
+                                        Case UCase("Familia") : RowX("Familia") = oRecordex.GetValue("Familia").ToString()
+                                        Case UCase("SubFamil") : RowX("SubFamil") = oRecordex.GetValue("SubFamilia").ToString()
+                                        Case UCase("Fornec") : RowX("Fornec") = oRecordex.GetValue("Forn").ToString()
                                         Case UCase("QtMinCom") : If oRecordex.GetValue("QtdEmb").ToString() = "" Then RowX("QtMinCom") = 0 Else RowX("QtMinCom") = TransformaEmDecimal(oRecordex.GetValue("QtdEmb").ToString())
                                         Case UCase("PVPSIVA") : If oRecordex.GetValue("PVP1").ToString() = "" Then RowX("PVPSIVA") = 0 Else RowX("PVPSIVA") = TransformaEmDecimal(oRecordex.GetValue("PVP1").ToString())
                                         ' On insert, only "S" marks the article inactive (-1).
@@ -113,27 +113,27 @@ Partial Public Class FrmImportar
                                 ' unchanged. Only filled cells overwrite, and each one marks the
                                 ' row for saving.
                                 If Not IsDBNull(oRecordex.GetValue("Descr")) And TransformaEmString(oRecordex.GetValue("Descr")) > "" Then
-                                    oTabela.Rows(0).Item("Nome") = Replace(TransformaEmString(oRecordex.GetValue("Descr").ToString()), "'", "''")
+                                    oTabela.Rows(0).Item("Nome") = Replace(oRecordex.GetValue("Descr").ToString(), "'", "''")
                                     Gravar = True
                                 End If
 
                                 If Not IsDBNull(oRecordex.GetValue("Grupo")) And TransformaEmString(oRecordex.GetValue("Grupo")) > "" Then
-                                    oTabela.Rows(0).Item("Grupo") = TransformaEmString(oRecordex.GetValue("Grupo").ToString())
+                                    oTabela.Rows(0).Item("Grupo") = oRecordex.GetValue("Grupo").ToString()
                                     Gravar = True
                                 End If
 
                                 If Not IsDBNull(oRecordex.GetValue("Familia")) And TransformaEmString(oRecordex.GetValue("Familia")) > "" Then
-                                    oTabela.Rows(0).Item("Familia") = TransformaEmString(oRecordex.GetValue("Familia").ToString())
+                                    oTabela.Rows(0).Item("Familia") = oRecordex.GetValue("Familia").ToString()
                                     Gravar = True
                                 End If
 
                                 If Not IsDBNull(oRecordex.GetValue("SubFamilia")) And TransformaEmString(oRecordex.GetValue("SubFamilia")) > "" Then
-                                    oTabela.Rows(0).Item("SubFamil") = TransformaEmString(oRecordex.GetValue("SubFamilia").ToString())
+                                    oTabela.Rows(0).Item("SubFamil") = oRecordex.GetValue("SubFamilia").ToString()
                                     Gravar = True
                                 End If
 
                                 If Not IsDBNull(oRecordex.GetValue("Forn")) And TransformaEmString(oRecordex.GetValue("Forn")) > "" Then
-                                    oTabela.Rows(0).Item("Fornec") = TransformaEmString(oRecordex.GetValue("Forn").ToString())
+                                    oTabela.Rows(0).Item("Fornec") = oRecordex.GetValue("Forn").ToString()
                                     Gravar = True
                                 End If
 
@@ -229,7 +229,7 @@ Partial Public Class FrmImportar
                                 End If
 
                                 If Not IsDBNull(oRecordex.GetValue("DescPr")) And TransformaEmString(oRecordex.GetValue("DescPr")) > "" Then
-                                    oTabela.Rows(0).Item("DescProx") = TransformaEmString(oRecordex.GetValue("DescPr").ToString())
+                                    oTabela.Rows(0).Item("DescProx") = oRecordex.GetValue("DescPr").ToString()
                                     Gravar = True
                                 End If
 

@@ -38,10 +38,10 @@ Partial Public Class FrmImportar
         ' The connection setup dialog runs in three cases: the file is missing, one of server,
         ' user, password or company is empty, or bPedeBD is True. If it returns False, End
         ' terminates the whole application at once.
-        If Not System.IO.File.Exists(mySession.FicheiroIni.ToString) Then
+        If Not System.IO.File.Exists(mySession.FicheiroIni) Then
 
             oS = New Geral.Base
-            If Not oS.Ligacaodados_Criar(mySession.FicheiroIni.ToString) Then
+            If Not oS.Ligacaodados_Criar(mySession.FicheiroIni) Then
                 oS = Nothing
                 End
             End If
@@ -56,7 +56,7 @@ Partial Public Class FrmImportar
 
                     oS = New Geral.Base
 
-                    If Not oS.Ligacaodados_Criar(mySession.FicheiroIni.ToString) Then
+                    If Not oS.Ligacaodados_Criar(mySession.FicheiroIni) Then
                         oS = Nothing
                         End
                     End If
@@ -67,7 +67,7 @@ Partial Public Class FrmImportar
 
                 oS = New Geral.Base
 
-                If Not oS.Ligacaodados_Criar(mySession.FicheiroIni.ToString) Then
+                If Not oS.Ligacaodados_Criar(mySession.FicheiroIni) Then
                     oS = Nothing
                     End
                 End If
@@ -81,12 +81,12 @@ Partial Public Class FrmImportar
         ' mySession only gets connection details when LigacaoBaseDados returns True. Otherwise
         ' those properties are left unset here.
         If oS.LigacaoBaseDados(stringdeLigacaoDados, sServidor, sUsername, sPassword, sBaseDados,
-               mySession.FicheiroIni.ToString) Then
+               mySession.FicheiroIni) Then
             With mySession
                 .ConnectionString = stringdeLigacaoDados
-                .Servidor = sServidor.ToString
-                .SqlUser = sUsername.ToString
-                .SqlPassword = sPassword.ToString
+                .Servidor = sServidor
+                .SqlUser = sUsername
+                .SqlPassword = sPassword
                 .NomeBaseDados = sBaseDados
                 .FicheiroIni = sFile
 

@@ -50,7 +50,7 @@ Partial Public Class FrmImportar
                     End If
 
                     'Fornecedor 
-                    If TransformaEmString(dr16.Item(8).ToString) > "" Then
+                    If dr16.Item(8).ToString > "" Then
                         ' A supplier exists only if the lookup returns at least one row; an empty
                         ' cell is not looked up and is not an error.
                         dt = oDados.LerFornecedor(dr16.Item(8).ToString)
@@ -62,7 +62,7 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'Armazem
-                    If TransformaEmString(dr16.Item(15).ToString) > "" Then
+                    If dr16.Item(15).ToString > "" Then
                         dt = oDados.LerArmazem(dr16.Item(15).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
@@ -73,7 +73,7 @@ Partial Public Class FrmImportar
                     End If
 
                     'GRUPO
-                    If TransformaEmString(dr16.Item(1).ToString) > "" Then
+                    If dr16.Item(1).ToString > "" Then
                         dt = oDados.LerGrupo(dr16.Item(1).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
@@ -83,10 +83,10 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'FAMILIA
-                    If TransformaEmString(dr16.Item(2).ToString) > "" Then
+                    If dr16.Item(2).ToString > "" Then
                         ' The family is only checked when a group is also given; a family with no
                         ' group passes unchecked.
-                        If TransformaEmString(dr16.Item(1).ToString) > "" Then
+                        If dr16.Item(1).ToString > "" Then
                             dt = oDados.LerFamilia(dr16.Item(1).ToString, dr16.Item(2).ToString)
                             If dt.Rows.Count > 0 Then
                             Else
@@ -97,9 +97,9 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'SubFamilia
-                    If TransformaEmString(dr16.Item(3).ToString) > "" Then
+                    If dr16.Item(3).ToString > "" Then
                         ' The subfamily is only checked when both group and family are given.
-                        If TransformaEmString(dr16.Item(1).ToString) > "" And TransformaEmString(dr16.Item(2).ToString) > "" Then
+                        If dr16.Item(1).ToString > "" And dr16.Item(2).ToString > "" Then
                             dt = oDados.LerSubFamilia(dr16.Item(1).ToString, dr16.Item(2).ToString, dr16.Item(3).ToString)
                             If dt.Rows.Count > 0 Then
                             Else
@@ -110,7 +110,7 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'Fornecedor Ajuda
-                    If TransformaEmString(dr16.Item(19).ToString) > "" Then
+                    If dr16.Item(19).ToString > "" Then
                         ' The help supplier in column 19 is checked against the same supplier
                         ' lookup as column 8.
                         dt = oDados.LerFornecedor(dr16.Item(19).ToString)
@@ -125,12 +125,12 @@ Partial Public Class FrmImportar
                     'VERIFICAR DATA
                     'preencher registos
                     row("Artigo") = Mid(Trim(TransformaEmString(dr16.Item(0))), 1, 15)
-                    row("Grupo") = Mid(Trim(TransformaEmString(dr16.Item(1).ToString)), 1, 6)
-                    row("Familia") = Mid(Trim(TransformaEmString(dr16.Item(2).ToString)), 1, 6)
-                    row("SubFamilia") = Mid(Trim(TransformaEmString(dr16.Item(3).ToString)), 1, 6)
+                    row("Grupo") = Mid(Trim(dr16.Item(1).ToString), 1, 6)
+                    row("Familia") = Mid(Trim(dr16.Item(2).ToString), 1, 6)
+                    row("SubFamilia") = Mid(Trim(dr16.Item(3).ToString), 1, 6)
                     ' Numeric cells are stored as text with a comma as the decimal separator, e.g.
                     ' "12.50" becomes "12,50".
-                    row("PVP1") = Replace(TransformaEmString(dr16.Item(5).ToString), ".", ",")
+                    row("PVP1") = Replace(dr16.Item(5).ToString, ".", ",")
                     ' A null or blank cell is stored as an empty string; any other value is kept
                     ' as read.
                     If IsDBNull(dr16.Item(6)) Or TransformaEmString(dr16.Item(6)) = "" Then
@@ -138,8 +138,8 @@ Partial Public Class FrmImportar
                     Else
                         row("Inativo") = dr16.Item(6)
                     End If
-                    row("QtdEmb") = Replace(TransformaEmString(dr16.Item(7).ToString), ".", ",")
-                    row("Forn") = Mid(Trim(TransformaEmString(dr16.Item(8).ToString)), 1, 15)
+                    row("QtdEmb") = Replace(dr16.Item(7).ToString, ".", ",")
+                    row("Forn") = Mid(Trim(dr16.Item(8).ToString), 1, 15)
                     If Not IsDBNull(dr16.Item(9)) Then
                         ' The date text is read as dd/mm/yyyy: "15/03/2024" gives day 15, month 3
                         ' and year 2024.
@@ -158,29 +158,29 @@ Partial Public Class FrmImportar
                     End If
                     ' DataPr is stored as text even when the date check failed, so the user can
                     ' see the bad value.
-                    row("DataPr") = TransformaEmString(Mid(Trim(dr16.Item(9).ToString), 1, 15))
-                    row("PrecoPr") = Replace(TransformaEmString(dr16.Item(10).ToString), ".", ",")
-                    row("DescPr") = Replace(TransformaEmString(dr16.Item(11).ToString), ".", ",")
-                    row("PVP3") = Replace(TransformaEmString(dr16.Item(12).ToString), ".", ",")
+                    row("DataPr") = Mid(Trim(dr16.Item(9).ToString), 1, 15)
+                    row("PrecoPr") = Replace(dr16.Item(10).ToString, ".", ",")
+                    row("DescPr") = Replace(dr16.Item(11).ToString, ".", ",")
+                    row("PVP3") = Replace(dr16.Item(12).ToString, ".", ",")
                     row("Vazio") = ""
-                    row("ArtigoArm") = Mid(TransformaEmString(dr16.Item(14).ToString), 1, 15)
-                    row("Arm") = Mid(TransformaEmString(dr16.Item(15).ToString), 1, 15)
+                    row("ArtigoArm") = Mid(dr16.Item(14).ToString, 1, 15)
+                    row("Arm") = Mid(dr16.Item(15).ToString, 1, 15)
 
 
-                    row("StkMin") = Replace(TransformaEmString(dr16.Item(16).ToString), ".", ",")
-                    row("StkMax") = Replace(TransformaEmString(dr16.Item(17).ToString), ".", ",")
+                    row("StkMin") = Replace(dr16.Item(16).ToString, ".", ",")
+                    row("StkMax") = Replace(dr16.Item(17).ToString, ".", ",")
                     If IsDBNull(dr16.Item(18)) Or TransformaEmString(dr16.Item(18)) = "" Then
                         row("Cont") = ""
                     Else
                         row("Cont") = dr16.Item(18)
                     End If
-                    row("FornAjuda") = Mid(Trim(TransformaEmString(dr16.Item(19).ToString)), 1, 15)
+                    row("FornAjuda") = Mid(Trim(dr16.Item(19).ToString), 1, 15)
 
                     'Descricao
                     If sExiste = 0 Then
                         ' With no errors, the spreadsheet description is kept, cut to 80
                         ' characters.
-                        row("Descr") = Mid(Trim(TransformaEmString(dr16.Item(4).ToString)), 1, 80)
+                        row("Descr") = Mid(Trim(dr16.Item(4).ToString), 1, 80)
                     Else
                         row("Descr") = sDescr
                     End If
