@@ -267,12 +267,11 @@ Partial Public Class FrmImportar
     Private Sub BtConf_Click(sender As Object, e As EventArgs) Handles BtConf.Click
         Dim sVar As String
 
-        ' Chr(13) & Chr(10) is a CR+LF line break, which puts the question on its own line.
-        sVar = "Vai proceder à gravação da informação." & Chr(13) & Chr(10)
+        sVar = "Vai proceder à gravação da informação." & vbCrLf
         sVar += "Pretende continuar?"
         ' DefaultButton2 makes "No" the default button, so pressing Enter cancels rather than
         ' starts the save.
-        If MsgBox(sVar, MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Importar Artigos Precos") = MsgBoxResult.No Then
+        If MsgBox(sVar, MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, sNomeAplicacao) = MsgBoxResult.No Then
             Exit Sub
         End If
 
@@ -308,7 +307,7 @@ Partial Public Class FrmImportar
         End Select
         ' This line is reached only if the save routine returns normally. An exception there skips
         ' this message and the reset.
-        MsgBox("Operação concluída!", MsgBoxStyle.Information, "Importar Artigos Precos")
+        MsgBox("Operação concluída!", MsgBoxStyle.Information, sNomeAplicacao)
         ' Reuses the clear handler to set myQueroSair and empty the form after saving.
         btCancGerar_Click(sender, e)
 

@@ -19,7 +19,7 @@ Partial Public Class FrmImportar
         ' numbered or written.
         oDtL = oDados.LerArtigo(sArtDef)
         If oDtL.Rows.Count = 0 Then
-            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, "Importar Artigos Precos")
+            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, sNomeAplicacao)
             Exit Sub
         End If
 

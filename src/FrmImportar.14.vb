@@ -22,7 +22,7 @@ Partial Public Class FrmImportar
         ' Stops before any row is written, because every new item copies its other fields from
         ' this template row.
         If dtDefeito.Rows.Count = 0 Then
-            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, "Importar Artigos Precos")
+            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, sNomeAplicacao)
             Exit Sub
         End If
 
@@ -237,7 +237,7 @@ Partial Public Class FrmImportar
         'Obter o Artigo de Defeito
         dtDefeito = oDados.LerArtigo(sArtDef)
         If dtDefeito.Rows.Count = 0 Then
-            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, "Importar Artigos Precos")
+            MsgBox("O Artigo de Defeito não existe!", MsgBoxStyle.Critical, sNomeAplicacao)
             Exit Sub
         End If
 

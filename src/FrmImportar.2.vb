@@ -135,12 +135,12 @@ Partial Public Class FrmImportar
                         CarregaGrelha()
 
                     Else
-                        MsgBox("Excel sem conteúdo!", vbCritical, "Importar Artigos Precos")
+                        MsgBox("Excel sem conteúdo!", vbCritical, sNomeAplicacao)
                     End If
                 End If
             End If
         Catch ex As Exception
-            MsgBox(ex.Message, vbCritical, "Importar Artigos Precos")
+            MsgBox(ex.Message, vbCritical, sNomeAplicacao)
             Tb_Folder.Text = ""
             Bt_Folder.Select()
         End Try
@@ -202,7 +202,7 @@ Partial Public Class FrmImportar
                 worksheet = workbook.Worksheets.Item("Sage")
 
                 If IsNothing(worksheet) Then
-                    MsgBox("Folha de Excel errada!", vbCritical, "Importar Artigos Precos")
+                    MsgBox("Folha de Excel errada!", vbCritical, sNomeAplicacao)
                     bOk = False
                     Exit Sub
                 End If
@@ -222,7 +222,7 @@ Partial Public Class FrmImportar
             excelEngine.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, vbCritical, "Importar Artigos Precos")
+            MsgBox(ex.Message, vbCritical, sNomeAplicacao)
             bOk = False
             Tb_Folder.Text = ""
             Bt_Folder.Select()
@@ -351,7 +351,7 @@ Partial Public Class FrmImportar
         If myExcel.Rows.Count > 0 Then
 
             If bTudoOk = False Then
-                MsgBox("Existem anomalias na importação!", vbCritical, "Importar Artigos Precos")
+                MsgBox("Existem anomalias na importação!", vbCritical, sNomeAplicacao)
                 ' With anomalies, only formats D to H still enable confirming and exporting. The
                 ' others keep the buttons disabled from Bt_Folder_Click, so nothing can be
                 ' confirmed.
@@ -367,7 +367,7 @@ Partial Public Class FrmImportar
             End If
 
         Else
-            MsgBox("Não existem linhas a importar!", vbCritical, "Importar Artigos Precos")
+            MsgBox("Não existem linhas a importar!", vbCritical, sNomeAplicacao)
         End If
 
 

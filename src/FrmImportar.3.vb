@@ -574,7 +574,7 @@ Partial Public Class FrmImportar
 
         ' Without a supplier no reference can be resolved, so nothing is added to myExcel.
         If Tb_Fornec.Text = "" Then
-            MsgBox("Deve preencher o Fornecedor!", MsgBoxStyle.Information, "Importar Artigos Precos")
+            MsgBox("Deve preencher o Fornecedor!", MsgBoxStyle.Information, sNomeAplicacao)
             Exit Sub
         End If
 
