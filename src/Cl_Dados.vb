@@ -235,13 +235,13 @@ Public Class Cl_Dados
     ''' This matches on the free field CL09 instead of the item code. More than one row can come
     ''' back.
     ''' </summary>
-    Public Function LerArtigo_CLivre(ByVal sTemp As String) As DataTable
+    Public Function LerArtigo_CLivre(ByVal sRefArt As String) As DataTable
         Dim stResultado As DataTable
         Dim stSQL As String = String.Empty
 
         stSQL = "SELECT * "
         stSQL += " From ClArt"
-        stSQL += " WHERE CL09 = N'" & TextoSQL(sTemp) & "' "
+        stSQL += " WHERE CL09 = N'" & TextoSQL(sRefArt) & "' "
 
         Dim cAcesso As New Geral.AcessoDados()
         cAcesso.ConectionString = mySession.ConnectionString
@@ -812,7 +812,7 @@ Public Class Cl_Dados
     ''' The currency is fixed to 'EUR'. Price lines in other currencies are never touched by this
     ''' method.
     ''' </summary>
-    Public Function UpdateLinhaPrecos_ABA(ByVal dtIn As DataTable, ByVal sArt As String, iLInha As Int16) As Boolean
+    Public Function UpdateLinhaPrecos_ABA(ByVal dtIn As DataTable, ByVal sArt As String, iLinha As Int16) As Boolean
         Dim stSQL As String = String.Empty
         Dim bResultado As Boolean = False
 
@@ -821,7 +821,7 @@ Public Class Cl_Dados
             stSQL = " UPDATE Precos "
             ' Only PVP is changed. PVPIVA and DatInic keep their current values.
             stSQL += " Set PVP = '" & TextoSQL(Replace(row.Item("PVP"), ",", ".")) & "'"
-            stSQL += " WHERE Artigo='" & TextoSQL(sArt) & "' and Moeda='EUR' and LinPrc=" & iLInha & " "
+            stSQL += " WHERE Artigo='" & TextoSQL(sArt) & "' and Moeda='EUR' and LinPrc=" & iLinha & " "
 
             myListaSQL.Add(stSQL)
 

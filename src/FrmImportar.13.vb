@@ -13,7 +13,7 @@ Partial Public Class FrmImportar
         Dim oLinha As Syncfusion.Grouping.Record
         Dim oDt, oDtL As DataTable
         Dim i, iC As Long
-        Dim ss As Boolean = False
+        Dim Gravar As Boolean = False
 
         ' The default article is checked before any row is read. If it is missing, nothing is
         ' numbered or written.
@@ -30,13 +30,13 @@ Partial Public Class FrmImportar
 
         iC = Grid.Table.Records.Count - 1
         For i = 0 To iC
-            ss = False
+            Gravar = False
             oLinha = Grid.Table.Records(i)
             oDt = oDados.LerArtigo(oLinha.GetValue("Artigo"))
             If oDt.Rows.Count = 0 Then
                 Dim oRow As DataRow = oDt.NewRow()
                 vNum = vNum + 1
-                ss = True
+                Gravar = True
 
 
                 For Each dc As DataColumn In oDtL.Columns
@@ -76,36 +76,36 @@ Partial Public Class FrmImportar
             Else
                 ' On update, a text field changes only when the cell has a non-empty value. Blank
                 ' cells keep what is stored.
-                If Not IsDBNull(oLinha.GetValue("Descr")) AndAlso oLinha.GetValue("Descr") > "" Then oDt.Rows(0).Item("Nome") = oLinha.GetValue("Descr").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Fornec")) AndAlso oLinha.GetValue("Fornec") > "" Then oDt.Rows(0).Item("Fornec") = oLinha.GetValue("Fornec").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Grupo")) AndAlso oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("Fam")) AndAlso oLinha.GetValue("Fam") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Fam").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("SubFam")) AndAlso oLinha.GetValue("SubFam") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFam").ToString : ss = True
-                If oLinha.GetValue("Inativo").ToString > "" Then oDt.Rows(0).Item("Inactivo") = oLinha.GetValue("Inativo").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("Descr")) AndAlso oLinha.GetValue("Descr") > "" Then oDt.Rows(0).Item("Nome") = oLinha.GetValue("Descr").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("Fornec")) AndAlso oLinha.GetValue("Fornec") > "" Then oDt.Rows(0).Item("Fornec") = oLinha.GetValue("Fornec").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("Grupo")) AndAlso oLinha.GetValue("Grupo") > "" Then oDt.Rows(0).Item("Grupo") = oLinha.GetValue("Grupo").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("Fam")) AndAlso oLinha.GetValue("Fam") > "" Then oDt.Rows(0).Item("Familia") = oLinha.GetValue("Fam").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("SubFam")) AndAlso oLinha.GetValue("SubFam") > "" Then oDt.Rows(0).Item("SubFamil") = oLinha.GetValue("SubFam").ToString : Gravar = True
+                If oLinha.GetValue("Inativo").ToString > "" Then oDt.Rows(0).Item("Inactivo") = oLinha.GetValue("Inativo").ToString : Gravar = True
                 ' Prices and stock limits are replaced whenever the cell is not DBNull, unlike the
                 ' text fields above. A grid value of 0 therefore overwrites the stored value.
-                If Not IsDBNull(oLinha.GetValue("UltPCompra")) Then oDt.Rows(0).Item("UltPrCom") = oLinha.GetValue("UltPCompra").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("PrStandard")) Then oDt.Rows(0).Item("PRSTND") = oLinha.GetValue("PrStandard").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("PVPsIVA")) Then oDt.Rows(0).Item("PVPSIVA") = oLinha.GetValue("PVPsIVA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("PVPcIVA")) Then oDt.Rows(0).Item("PVPCIVA") = oLinha.GetValue("PVPcIVA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("PCPsIVA")) Then oDt.Rows(0).Item("PCMPSIVA") = oLinha.GetValue("PCPsIVA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("PCPcIVA")) Then oDt.Rows(0).Item("PCMPCIVA") = oLinha.GetValue("PCPcIVA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("StkMin")) Then oDt.Rows(0).Item("STMiN") = oLinha.GetValue("StkMin").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("StkMax")) Then oDt.Rows(0).Item("STMAX") = oLinha.GetValue("StkMax").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("UltPCompra")) Then oDt.Rows(0).Item("UltPrCom") = oLinha.GetValue("UltPCompra").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("PrStandard")) Then oDt.Rows(0).Item("PRSTND") = oLinha.GetValue("PrStandard").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("PVPsIVA")) Then oDt.Rows(0).Item("PVPSIVA") = oLinha.GetValue("PVPsIVA").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("PVPcIVA")) Then oDt.Rows(0).Item("PVPCIVA") = oLinha.GetValue("PVPcIVA").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("PCPsIVA")) Then oDt.Rows(0).Item("PCMPSIVA") = oLinha.GetValue("PCPsIVA").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("PCPcIVA")) Then oDt.Rows(0).Item("PCMPCIVA") = oLinha.GetValue("PCPcIVA").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("StkMin")) Then oDt.Rows(0).Item("STMiN") = oLinha.GetValue("StkMin").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("StkMax")) Then oDt.Rows(0).Item("STMAX") = oLinha.GetValue("StkMax").ToString : Gravar = True
 
                 ' The article is written back only if at least one field was assigned.
-                If ss Then oDados.UpdateArtigo_Valritec(oDt, oLinha.GetValue("Artigo").ToString)
+                If Gravar Then oDados.UpdateArtigo_Valritec(oDt, oLinha.GetValue("Artigo").ToString)
             End If
 
             ' The flag is reset so the supplier write depends only on this section.
-            ss = False
+            Gravar = False
 
             ' A supplier reference needs both an article code and a supplier code, since it is
             ' looked up by that pair.
             If oLinha.GetValue("Artigo") > "" And oLinha.GetValue("ACFornec") > "" Then
                 oDt = oDados.LerAjudaCompra(oLinha.GetValue("Artigo"), oLinha.GetValue("ACFornec"))
                 If oDt.Rows.Count = 0 Then
-                    ss = True
+                    Gravar = True
                     ' A new supplier reference takes its reference and description from the grid.
                     ' Every cost, discount and quantity starts at zero.
                     Dim oRow As DataRow = oDt.NewRow()
@@ -132,17 +132,17 @@ Partial Public Class FrmImportar
                 Else
                     ' On an existing supplier reference, only the reference and description can
                     ' change. Its costs are never touched here.
-                    If Not IsDBNull(oLinha.GetValue("ACRef")) AndAlso oLinha.GetValue("ACRef") > "" Then oDt.Rows(0).Item("RefArt") = oLinha.GetValue("ACRef").ToString : ss = True
-                    If Not IsDBNull(oLinha.GetValue("ACDescr")) AndAlso oLinha.GetValue("ACDescr") > "" Then oDt.Rows(0).Item("Descr") = oLinha.GetValue("ACDescr").ToString : ss = True
+                    If Not IsDBNull(oLinha.GetValue("ACRef")) AndAlso oLinha.GetValue("ACRef") > "" Then oDt.Rows(0).Item("RefArt") = oLinha.GetValue("ACRef").ToString : Gravar = True
+                    If Not IsDBNull(oLinha.GetValue("ACDescr")) AndAlso oLinha.GetValue("ACDescr") > "" Then oDt.Rows(0).Item("Descr") = oLinha.GetValue("ACDescr").ToString : Gravar = True
                 End If
-                If ss Then oDados.GravarAjudaCompra(oDt, oLinha.GetValue("Artigo"), oLinha.GetValue("ACFornec"))
+                If Gravar Then oDados.GravarAjudaCompra(oDt, oLinha.GetValue("Artigo"), oLinha.GetValue("ACFornec"))
             End If
 
-            ss = False
+            Gravar = False
             oDt = oDados.LerCamposLivres(oLinha.GetValue("Artigo"))
             ' A missing custom-field record is created from all ten cells, empty or not.
             If oDt.Rows.Count = 0 Then
-                ss = True
+                Gravar = True
                 Dim oRow As DataRow = oDt.NewRow()
                 oRow("Codigo") = oLinha.GetValue("Artigo").ToString
                 oRow("Cl01") = oLinha.GetValue("CLAssociado").ToString
@@ -161,19 +161,19 @@ Partial Public Class FrmImportar
             Else
                 ' On an existing custom-field record, only non-empty cells overwrite what is
                 ' stored.
-                If Not IsDBNull(oLinha.GetValue("CLAssociado")) AndAlso oLinha.GetValue("CLAssociado") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CLAssociado").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLSubstituto")) AndAlso oLinha.GetValue("CLSubstituto") > "" Then oDt.Rows(0).Item("Cl02") = oLinha.GetValue("CLSubstituto").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLUDI")) AndAlso oLinha.GetValue("CLUDI") > "" Then oDt.Rows(0).Item("Cl03") = oLinha.GetValue("CLUDI").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLCDM")) AndAlso oLinha.GetValue("CLCDM") > "" Then oDt.Rows(0).Item("Cl04") = oLinha.GetValue("CLCDM").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLAESCULAP")) AndAlso oLinha.GetValue("CLAESCULAP") > "" Then oDt.Rows(0).Item("Cl06") = oLinha.GetValue("CLAESCULAP").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLNOPA")) AndAlso oLinha.GetValue("CLNOPA") > "" Then oDt.Rows(0).Item("Cl07") = oLinha.GetValue("CLNOPA").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLNPDM")) AndAlso oLinha.GetValue("CLNPDM") > "" Then oDt.Rows(0).Item("Cl05") = oLinha.GetValue("CLNPDM").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLDataCriar")) AndAlso oLinha.GetValue("CLDataCriar") > "" Then oDt.Rows(0).Item("Cl08") = oLinha.GetValue("CLDataCriar").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLGarantia")) AndAlso oLinha.GetValue("CLGarantia") > "" Then oDt.Rows(0).Item("Cl09") = oLinha.GetValue("CLGarantia").ToString : ss = True
-                If Not IsDBNull(oLinha.GetValue("CLMarca")) AndAlso oLinha.GetValue("CLMarca") > "" Then oDt.Rows(0).Item("Cl10") = oLinha.GetValue("CLMarca").ToString : ss = True
+                If Not IsDBNull(oLinha.GetValue("CLAssociado")) AndAlso oLinha.GetValue("CLAssociado") > "" Then oDt.Rows(0).Item("Cl01") = oLinha.GetValue("CLAssociado").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLSubstituto")) AndAlso oLinha.GetValue("CLSubstituto") > "" Then oDt.Rows(0).Item("Cl02") = oLinha.GetValue("CLSubstituto").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLUDI")) AndAlso oLinha.GetValue("CLUDI") > "" Then oDt.Rows(0).Item("Cl03") = oLinha.GetValue("CLUDI").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLCDM")) AndAlso oLinha.GetValue("CLCDM") > "" Then oDt.Rows(0).Item("Cl04") = oLinha.GetValue("CLCDM").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLAESCULAP")) AndAlso oLinha.GetValue("CLAESCULAP") > "" Then oDt.Rows(0).Item("Cl06") = oLinha.GetValue("CLAESCULAP").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLNOPA")) AndAlso oLinha.GetValue("CLNOPA") > "" Then oDt.Rows(0).Item("Cl07") = oLinha.GetValue("CLNOPA").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLNPDM")) AndAlso oLinha.GetValue("CLNPDM") > "" Then oDt.Rows(0).Item("Cl05") = oLinha.GetValue("CLNPDM").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLDataCriar")) AndAlso oLinha.GetValue("CLDataCriar") > "" Then oDt.Rows(0).Item("Cl08") = oLinha.GetValue("CLDataCriar").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLGarantia")) AndAlso oLinha.GetValue("CLGarantia") > "" Then oDt.Rows(0).Item("Cl09") = oLinha.GetValue("CLGarantia").ToString : Gravar = True
+                If Not IsDBNull(oLinha.GetValue("CLMarca")) AndAlso oLinha.GetValue("CLMarca") > "" Then oDt.Rows(0).Item("Cl10") = oLinha.GetValue("CLMarca").ToString : Gravar = True
             End If
 
-            If ss Then oDados.GravarCamposLivres(oDt, oLinha.GetValue("Artigo"))
+            If Gravar Then oDados.GravarCamposLivres(oDt, oLinha.GetValue("Artigo"))
 
         Next
 

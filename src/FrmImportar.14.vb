@@ -229,7 +229,7 @@ Partial Public Class FrmImportar
         Dim i As Long
         Dim imax As Long
         Dim iLinha As Int16
-        Dim ss As Boolean = False
+        Dim Gravar As Boolean = False
         Dim dtDefeito As System.Data.DataTable
         Dim lArtigo As Boolean = False
         Dim Numero As Long
@@ -341,11 +341,11 @@ Partial Public Class FrmImportar
                 Next
 
                 'Ajuda de Compra
-                ss = False
+                Gravar = False
                 If oReg.GetValue("Forneced") > "" Then
                     oDt = oDados.LerAjudaCompra(oReg.GetValue("Codigo").ToString, oReg.GetValue("Forneced"))
                     If oDt.Rows.Count = 0 Then
-                        ss = True
+                        Gravar = True
                         oDr = oDt.NewRow()
                         oDr("Artigo") = oReg.GetValue("Codigo").ToString
                         oDr("Forneced") = oReg.GetValue("Forneced").ToString
@@ -368,11 +368,11 @@ Partial Public Class FrmImportar
                         oDr("EANART") = ""
                         oDt.Rows.Add(oDr)
                     Else
-                        If oReg.GetValue("RefArt") > "" Then oDt.Rows(0).Item("RefArt") = oReg.GetValue("RefArt").ToString : ss = True
-                        If oReg.GetValue("PrProx") > "" Then oDt.Rows(0).Item("Prprox") = oReg.GetValue("PrProx").ToString : ss = True
-                        If oReg.GetValue("DescProx") > "" Then oDt.Rows(0).Item("DescProx") = oReg.GetValue("DescProx").ToString : ss = True
+                        If oReg.GetValue("RefArt") > "" Then oDt.Rows(0).Item("RefArt") = oReg.GetValue("RefArt").ToString : Gravar = True
+                        If oReg.GetValue("PrProx") > "" Then oDt.Rows(0).Item("Prprox") = oReg.GetValue("PrProx").ToString : Gravar = True
+                        If oReg.GetValue("DescProx") > "" Then oDt.Rows(0).Item("DescProx") = oReg.GetValue("DescProx").ToString : Gravar = True
                     End If
-                    If ss Then oDados.GravarAjudaCompra(oDt, oReg.GetValue("Codigo").ToString, oReg.GetValue("Forneced"))
+                    If Gravar Then oDados.GravarAjudaCompra(oDt, oReg.GetValue("Codigo").ToString, oReg.GetValue("Forneced"))
                 End If
 
                 'Codigo Barras
@@ -396,10 +396,10 @@ Partial Public Class FrmImportar
                 End If
 
                 'Campos Livres CL05 e CL06
-                ss = False
+                Gravar = False
                 oDt = oDados.LerCamposLivres(oReg.GetValue("Codigo").ToString)
                 If oDt.Rows.Count = 0 Then
-                    ss = True
+                    Gravar = True
                     oDr = oDt.NewRow()
                     oDr("Codigo") = oReg.GetValue("Codigo").ToString
                     oDr("Cl01") = ""
@@ -414,10 +414,10 @@ Partial Public Class FrmImportar
                     oDr("Cl10") = ""
                     oDt.Rows.Add(oDr)
                 Else
-                    If oReg.GetValue("CLA05") > "" Then oDt.Rows(0).Item("Cl05") = oReg.GetValue("CLA05").ToString : ss = True
-                    If oReg.GetValue("CLA06") > "" Then oDt.Rows(0).Item("Cl06") = oReg.GetValue("CLA06").ToString : ss = True
+                    If oReg.GetValue("CLA05") > "" Then oDt.Rows(0).Item("Cl05") = oReg.GetValue("CLA05").ToString : Gravar = True
+                    If oReg.GetValue("CLA06") > "" Then oDt.Rows(0).Item("Cl06") = oReg.GetValue("CLA06").ToString : Gravar = True
                 End If
-                If ss Then oDados.GravarCamposLivres(oDt, oReg.GetValue("Codigo").ToString)
+                If Gravar Then oDados.GravarCamposLivres(oDt, oReg.GetValue("Codigo").ToString)
 
             End If
         Next

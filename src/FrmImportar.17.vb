@@ -222,12 +222,12 @@ Partial Public Class FrmImportar
         sFicheiro = OpenFile_Excel()
         ' ".xlsx" is added unless the name's last part after a "." is XLS or XLSX, in any case.
         ' "C:\a.b\lista" ends in "b\lista", so it gets ".xlsx".
-        Dim DescisaoFich() As String = Split(sFicheiro, ".")
+        Dim PartesFich() As String = Split(sFicheiro, ".")
         Try
             'Inserir extensao
             If sFicheiro <> "" Then
-                If UBound(DescisaoFich) >= 1 Then
-                    If UCase(DescisaoFich(UBound(DescisaoFich))) = "XLS" Or UCase(DescisaoFich(UBound(DescisaoFich))) = "XLSX" Then
+                If UBound(PartesFich) >= 1 Then
+                    If UCase(PartesFich(UBound(PartesFich))) = "XLS" Or UCase(PartesFich(UBound(PartesFich))) = "XLSX" Then
 
                     Else
                         sFicheiro = sFicheiro & ".xlsx"
@@ -257,7 +257,7 @@ Partial Public Class FrmImportar
     ''' Reads keys BD01 to BD20 from OutrasBDS, keeps the non-empty values, and joins them with ";".
     ''' The trailing ";" is removed before splitting.
     ''' </summary>
-    Public Sub CarregarBD(ByRef sBD_L3W() As String)
+    Public Sub CarregarBD(ByRef sBD_GALRONIX() As String)
         Dim X As Int16
         Dim sDados, sBD As String
 
@@ -279,7 +279,7 @@ Partial Public Class FrmImportar
             End If
         Next
         sBD = Mid(sBD, 1, Len(sBD) - 1)
-        sBD_L3W = Split(sBD, ";")
+        sBD_GALRONIX = Split(sBD, ";")
     End Sub
 
 
@@ -287,7 +287,7 @@ Partial Public Class FrmImportar
     ''' Each entry has the form "name,flag". Only entries flagged "S" are checked: each one is made
     ''' the active database and searched for the default article.
     ''' </summary>
-    Public Sub LerArtDef_L3W(ByVal sDB() As String)
+    Public Sub LerArtDef_GALRONIX(ByVal sDB() As String)
         Dim sFicheiroIni, sCaminho As String
         sCaminho = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno\"
         sFicheiroIni = sCaminho & sFicheiroisi & ".isi"
@@ -303,7 +303,7 @@ Partial Public Class FrmImportar
         Dim y As String()
         Dim X As Int16
         Dim oDt As DataTable
-        Dim bEncontrouManutnecao As Boolean = False
+        Dim bFaltaArtDef As Boolean = False
         For X = 0 To (UBound(sDB))
             y = Split(sDB(X), ",")
             If y(1) = "S" Then
@@ -312,13 +312,13 @@ Partial Public Class FrmImportar
                 oDt = oDados.LerArtigo(sArtDef)
                 If oDt.Rows.Count = 0 Then
                     MsgBox("O Artigo de Defeito não existe na BD " & y(0), MsgBoxStyle.Critical, sNomeAplicacao)
-                    bEncontrouManutnecao = True
+                    bFaltaArtDef = True
                 End If
             End If
         Next
         ' If an article is missing, this returns while still connected to the last database
         ' checked.
-        If bEncontrouManutnecao = True Then
+        If bFaltaArtDef = True Then
             Exit Sub
         End If
         ' When all checks pass, the first entry becomes the active database again.
@@ -335,7 +335,7 @@ Partial Public Class FrmImportar
         sFicheiroIni = sCaminho & sFicheiroisi & ".isi"
         Init.FicheiroIni = sFicheiroIni
 
-        ' This is the same sequence as in LerArtDef_L3W: the name goes into SQL/Empresa, then
+        ' This is the same sequence as in LerArtDef_GALRONIX: the name goes into SQL/Empresa, then
         ' LigaBD(False) reconnects.
         Init.Escrever("SQL", "Empresa", NomeBD, False)
         LigaBD(False)

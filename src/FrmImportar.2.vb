@@ -119,7 +119,7 @@ Partial Public Class FrmImportar
     Sub EscolheFolder()
 
         Dim f As String
-        Dim bSaiSeErrado As Boolean = True
+        Dim bOk As Boolean = True
         f = OpenFile_Excel()
 
         Try
@@ -127,10 +127,10 @@ Partial Public Class FrmImportar
             ' comparison, so cancelling does nothing.
             If f <> "" Then
                 Tb_Folder.Text = f
-                AbrirExcel(f, bSaiSeErrado)
+                AbrirExcel(f, bOk)
                 ' AbrirExcel sets this to False when the required sheet is missing or the sheet
                 ' can't be read. Both cases have already shown their own message.
-                If bSaiSeErrado Then
+                If bOk Then
                     If dtExcel.Rows.Count > 0 Then
                         CarregaGrelha()
 
@@ -625,7 +625,7 @@ Partial Public Class FrmImportar
         Dim Dt As DataTable
         Dim NewRow As DataRow
         Dim sMotivo As String = ""
-        Dim EMD As String
+        Dim Existe As String
 
         Dim iMes As Int16, iAno As Int16, iDia As Int16, iLinha As Int16
         Dim cont As Long = -1
@@ -649,22 +649,22 @@ Partial Public Class FrmImportar
                 ' date, 4 price, 5 price with IVA.
                 If IsDBNull(Row(0)) = False Then
 
-                    ' EMD is text holding 0, 1 or 2, later compared with numbers through implicit
-                    ' conversion. Each check below overwrites EMD and sMotivo, so the row shows
+                    ' Existe is text holding 0, 1 or 2, later compared with numbers through implicit
+                    ' conversion. Each check below overwrites Existe and sMotivo, so the row shows
                     ' the message and code of the last failing check.
-                    EMD = 0
+                    Existe = 0
 
                     Dt = oDados.LerArtigo(Row(0).ToString)
                     If Dt.Rows.Count > 0 Then
 
-                        EMD = 0
+                        Existe = 0
                         ' When the article exists, Descr shows its name. Otherwise it shows the
                         ' error message.
                         sMotivo = Dt.Rows(0).Item("Nome")
 
                     Else
                         bTudoOk = False
-                        EMD = 1
+                        Existe = 1
                         sMotivo = "Artigo não existente!"
                     End If
 
@@ -672,7 +672,7 @@ Partial Public Class FrmImportar
                     ' applied when the row is stored.
                     If Len(Trim(Row(0))) > 15 Then
                         bTudoOk = False
-                        EMD = 1
+                        Existe = 1
                         sMotivo = "Artigo errado!"
                     End If
 
@@ -681,7 +681,7 @@ Partial Public Class FrmImportar
                     If Len(Trim(Row(3))) = 10 And Mid(Row(3), 3, 1) = "-" And Mid(Row(3), 6, 1) = "-" Then
                     Else
                         bTudoOk = False
-                        EMD = 2
+                        Existe = 2
                         sMotivo = "Data errada!"
                     End If
 
@@ -694,7 +694,7 @@ Partial Public Class FrmImportar
                     If iAno >= 2020 AndAlso iMes > 0 AndAlso iMes <= 12 AndAlso iDia > 0 AndAlso iDia <= Date.DaysInMonth(iAno, iMes) Then
                     Else
                         bTudoOk = False
-                        EMD = 2
+                        Existe = 2
                         sMotivo = "Data errada!"
                     End If
 
@@ -702,14 +702,14 @@ Partial Public Class FrmImportar
                     Dt = oDados.LerLinhaPreco(iLinha)
                     If Dt.Rows.Count = 0 Then
                         bTudoOk = False
-                        EMD = 2
+                        Existe = 2
                         sMotivo = "Linha de Preços não existe!"
                     End If
 
                     If IsNumeric(Row(4)) And IsNumeric(Row(5)) Then
                     Else
                         bTudoOk = False
-                        EMD = 1
+                        Existe = 1
                         sMotivo = "Preço errado!"
                     End If
 
@@ -728,7 +728,7 @@ Partial Public Class FrmImportar
 
                     ' A code of 2 leaves the start date empty. This is because the date text is
                     ' only known to be valid when no date or price line check failed last.
-                    If EMD = 2 Then
+                    If Existe = 2 Then
                         bTudoOk = False
                         NewRow("DataInicio") = DBNull.Value
                     Else
@@ -741,7 +741,7 @@ Partial Public Class FrmImportar
 
                     ' Column lookup on a DataRow ignores case when only one column matches, so
                     ' "EXISTE" reaches the "Existe" column.
-                    NewRow("EXISTE") = EMD
+                    NewRow("EXISTE") = Existe
 
 
                     myExcel.Rows.Add(NewRow)

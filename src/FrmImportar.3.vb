@@ -19,10 +19,10 @@ Partial Public Class FrmImportar
 
 #End Region
 
-#Region "Excel - Norledex"
+#Region "Excel - Grilo Artigos"
 
     ''' <summary>
-    ''' Norledex layout: column 0 is the article, and columns 1 to 8 are stock limits, reorder
+    ''' Grilo article layout: column 0 is the article, and columns 1 to 8 are stock limits, reorder
     ''' point, day counts and minimum quantities. Descr holds the article name or the error.
     ''' </summary>
     Public Sub PreencheExcel_Grilo_Artigos()

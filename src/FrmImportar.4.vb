@@ -21,15 +21,15 @@ Partial Public Class FrmImportar
         Dim Existe As String
 
 
-        Dim nivelInLoop As Long = -1
+        Dim nCont As Long = -1
         bTudoOk = True
 
         Dim LinhaNova As DataRow
 
         ' The first row of dtExcel is always skipped, so data is read from the second row on.
         For Each row As DataRow In dtExcel.Rows
-            nivelInLoop += 1
-            If nivelInLoop > 0 Then
+            nCont += 1
+            If nCont > 0 Then
 
                 LinhaNova = myExcel.NewRow
 
@@ -231,14 +231,14 @@ Partial Public Class FrmImportar
         Dim Existe As String
 
 
-        Dim nivelInLoop As Long = -1
+        Dim nCont As Long = -1
         bTudoOk = True
 
         Dim LinhaNova As DataRow
 
         For Each row As DataRow In dtExcel.Rows
-            nivelInLoop += 1
-            If nivelInLoop > 0 Then
+            nCont += 1
+            If nCont > 0 Then
 
                 LinhaNova = myExcel.NewRow
 
@@ -344,15 +344,15 @@ Partial Public Class FrmImportar
         Dim dt As DataTable
         Dim MensagemErro As String = ""
         Dim Existe As String
-        Dim nivelInLoop As Long = -1
+        Dim nCont As Long = -1
         bTudoOk = True
 
         Dim LinhaNova As DataRow
         Dim RefArt As String
 
         For Each row As DataRow In dtExcel.Rows
-            nivelInLoop += 1
-            If nivelInLoop > 0 Then
+            nCont += 1
+            If nCont > 0 Then
 
                 LinhaNova = myExcel.NewRow
                 If Not IsDBNull(row(0)) Then

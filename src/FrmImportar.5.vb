@@ -13,12 +13,12 @@ Partial Public Class FrmImportar
         Dim dt As DataTable
         Dim sDescr = ""
         Dim sExiste As String
-        Dim iAno16, iMes16, iDia16 As Int16
+        Dim iAno, iMes, iDia As Int16
         Dim lContador As Long = -1
 
         bTudoOk = True
 
-        For Each dr16 As DataRow In dtExcel.Rows
+        For Each drExcel As DataRow In dtExcel.Rows
             lContador = lContador + 1
             ' Row 0 of dtExcel is never copied or checked; only rows from index 1 onward are
             ' processed.
@@ -29,7 +29,7 @@ Partial Public Class FrmImportar
                 row = myExcel.NewRow()
                 ' A row is kept if either column 0 or column 14 has a value; rows where both are
                 ' null are dropped without a marker.
-                If Not IsDBNull(dr16.Item(0)) Or Not IsDBNull(dr16.Item(14)) Then
+                If Not IsDBNull(drExcel.Item(0)) Or Not IsDBNull(drExcel.Item(14)) Then
 
                     ' sExiste ends as 0 when the row is clean, 1 for a lookup or length error, and
                     ' 2 when the date is the last error found; anything above 0 turns the row red.
@@ -41,7 +41,7 @@ Partial Public Class FrmImportar
                     'VERIFICAR ERROS
 
                     'Artigo
-                    If Len(Trim(TransformaEmString(dr16.Item(0)))) > 15 Then
+                    If Len(Trim(TransformaEmString(drExcel.Item(0)))) > 15 Then
                         ' An article code over 15 characters is flagged here, but it is still
                         ' stored cut to its first 15 characters.
                         bTudoOk = False
@@ -50,10 +50,10 @@ Partial Public Class FrmImportar
                     End If
 
                     'Fornecedor 
-                    If dr16.Item(8).ToString > "" Then
+                    If drExcel.Item(8).ToString > "" Then
                         ' A supplier exists only if the lookup returns at least one row; an empty
                         ' cell is not looked up and is not an error.
-                        dt = oDados.LerFornecedor(dr16.Item(8).ToString)
+                        dt = oDados.LerFornecedor(drExcel.Item(8).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
                             bTudoOk = False
@@ -62,8 +62,8 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'Armazem
-                    If dr16.Item(15).ToString > "" Then
-                        dt = oDados.LerArmazem(dr16.Item(15).ToString)
+                    If drExcel.Item(15).ToString > "" Then
+                        dt = oDados.LerArmazem(drExcel.Item(15).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
                             bTudoOk = False
@@ -73,8 +73,8 @@ Partial Public Class FrmImportar
                     End If
 
                     'GRUPO
-                    If dr16.Item(1).ToString > "" Then
-                        dt = oDados.LerGrupo(dr16.Item(1).ToString)
+                    If drExcel.Item(1).ToString > "" Then
+                        dt = oDados.LerGrupo(drExcel.Item(1).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
                             bTudoOk = False
@@ -83,11 +83,11 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'FAMILIA
-                    If dr16.Item(2).ToString > "" Then
+                    If drExcel.Item(2).ToString > "" Then
                         ' The family is only checked when a group is also given; a family with no
                         ' group passes unchecked.
-                        If dr16.Item(1).ToString > "" Then
-                            dt = oDados.LerFamilia(dr16.Item(1).ToString, dr16.Item(2).ToString)
+                        If drExcel.Item(1).ToString > "" Then
+                            dt = oDados.LerFamilia(drExcel.Item(1).ToString, drExcel.Item(2).ToString)
                             If dt.Rows.Count > 0 Then
                             Else
                                 bTudoOk = False
@@ -97,10 +97,10 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'SubFamilia
-                    If dr16.Item(3).ToString > "" Then
+                    If drExcel.Item(3).ToString > "" Then
                         ' The subfamily is only checked when both group and family are given.
-                        If dr16.Item(1).ToString > "" And dr16.Item(2).ToString > "" Then
-                            dt = oDados.LerSubFamilia(dr16.Item(1).ToString, dr16.Item(2).ToString, dr16.Item(3).ToString)
+                        If drExcel.Item(1).ToString > "" And drExcel.Item(2).ToString > "" Then
+                            dt = oDados.LerSubFamilia(drExcel.Item(1).ToString, drExcel.Item(2).ToString, drExcel.Item(3).ToString)
                             If dt.Rows.Count > 0 Then
                             Else
                                 bTudoOk = False
@@ -110,10 +110,10 @@ Partial Public Class FrmImportar
                         End If
                     End If
                     'Fornecedor Ajuda
-                    If dr16.Item(19).ToString > "" Then
+                    If drExcel.Item(19).ToString > "" Then
                         ' The help supplier in column 19 is checked against the same supplier
                         ' lookup as column 8.
-                        dt = oDados.LerFornecedor(dr16.Item(19).ToString)
+                        dt = oDados.LerFornecedor(drExcel.Item(19).ToString)
                         If dt.Rows.Count > 0 Then
                         Else
                             bTudoOk = False
@@ -124,30 +124,30 @@ Partial Public Class FrmImportar
 
                     'VERIFICAR DATA
                     'preencher registos
-                    row("Artigo") = Mid(Trim(TransformaEmString(dr16.Item(0))), 1, 15)
-                    row("Grupo") = Mid(Trim(dr16.Item(1).ToString), 1, 6)
-                    row("Familia") = Mid(Trim(dr16.Item(2).ToString), 1, 6)
-                    row("SubFamilia") = Mid(Trim(dr16.Item(3).ToString), 1, 6)
+                    row("Artigo") = Mid(Trim(TransformaEmString(drExcel.Item(0))), 1, 15)
+                    row("Grupo") = Mid(Trim(drExcel.Item(1).ToString), 1, 6)
+                    row("Familia") = Mid(Trim(drExcel.Item(2).ToString), 1, 6)
+                    row("SubFamilia") = Mid(Trim(drExcel.Item(3).ToString), 1, 6)
                     ' Numeric cells are stored as text with a comma as the decimal separator, e.g.
                     ' "12.50" becomes "12,50".
-                    row("PVP1") = Replace(dr16.Item(5).ToString, ".", ",")
+                    row("PVP1") = Replace(drExcel.Item(5).ToString, ".", ",")
                     ' A null or blank cell is stored as an empty string; any other value is kept
                     ' as read.
-                    If IsDBNull(dr16.Item(6)) Or TransformaEmString(dr16.Item(6)) = "" Then
+                    If IsDBNull(drExcel.Item(6)) Or TransformaEmString(drExcel.Item(6)) = "" Then
                         row("Inativo") = ""
                     Else
-                        row("Inativo") = dr16.Item(6)
+                        row("Inativo") = drExcel.Item(6)
                     End If
-                    row("QtdEmb") = Replace(dr16.Item(7).ToString, ".", ",")
-                    row("Forn") = Mid(Trim(dr16.Item(8).ToString), 1, 15)
-                    If Not IsDBNull(dr16.Item(9)) Then
+                    row("QtdEmb") = Replace(drExcel.Item(7).ToString, ".", ",")
+                    row("Forn") = Mid(Trim(drExcel.Item(8).ToString), 1, 15)
+                    If Not IsDBNull(drExcel.Item(9)) Then
                         ' The date text is read as dd/mm/yyyy: "15/03/2024" gives day 15, month 3
                         ' and year 2024.
-                        iAno16 = TransformaEmInteiro(Mid(dr16.Item(9), 7, 4))
-                        iMes16 = TransformaEmInteiro(Mid(dr16.Item(9), 4, 2))
-                        iDia16 = TransformaEmInteiro(Mid(dr16.Item(9), 1, 2))
+                        iAno = TransformaEmInteiro(Mid(drExcel.Item(9), 7, 4))
+                        iMes = TransformaEmInteiro(Mid(drExcel.Item(9), 4, 2))
+                        iDia = TransformaEmInteiro(Mid(drExcel.Item(9), 1, 2))
                         ' Accepts years from 2020 on, months 1 to 12 and the days that the month has.
-                        If iAno16 >= 2020 AndAlso iMes16 > 0 AndAlso iMes16 <= 12 AndAlso iDia16 > 0 AndAlso iDia16 <= Date.DaysInMonth(iAno16, iMes16) Then
+                        If iAno >= 2020 AndAlso iMes > 0 AndAlso iMes <= 12 AndAlso iDia > 0 AndAlso iDia <= Date.DaysInMonth(iAno, iMes) Then
                         Else
                             bTudoOk = False
                             ' This overwrites any earlier 1, so a row with a date error always
@@ -158,29 +158,29 @@ Partial Public Class FrmImportar
                     End If
                     ' DataPr is stored as text even when the date check failed, so the user can
                     ' see the bad value.
-                    row("DataPr") = Mid(Trim(dr16.Item(9).ToString), 1, 15)
-                    row("PrecoPr") = Replace(dr16.Item(10).ToString, ".", ",")
-                    row("DescPr") = Replace(dr16.Item(11).ToString, ".", ",")
-                    row("PVP3") = Replace(dr16.Item(12).ToString, ".", ",")
+                    row("DataPr") = Mid(Trim(drExcel.Item(9).ToString), 1, 15)
+                    row("PrecoPr") = Replace(drExcel.Item(10).ToString, ".", ",")
+                    row("DescPr") = Replace(drExcel.Item(11).ToString, ".", ",")
+                    row("PVP3") = Replace(drExcel.Item(12).ToString, ".", ",")
                     row("Vazio") = ""
-                    row("ArtigoArm") = Mid(dr16.Item(14).ToString, 1, 15)
-                    row("Arm") = Mid(dr16.Item(15).ToString, 1, 15)
+                    row("ArtigoArm") = Mid(drExcel.Item(14).ToString, 1, 15)
+                    row("Arm") = Mid(drExcel.Item(15).ToString, 1, 15)
 
 
-                    row("StkMin") = Replace(dr16.Item(16).ToString, ".", ",")
-                    row("StkMax") = Replace(dr16.Item(17).ToString, ".", ",")
-                    If IsDBNull(dr16.Item(18)) Or TransformaEmString(dr16.Item(18)) = "" Then
+                    row("StkMin") = Replace(drExcel.Item(16).ToString, ".", ",")
+                    row("StkMax") = Replace(drExcel.Item(17).ToString, ".", ",")
+                    If IsDBNull(drExcel.Item(18)) Or TransformaEmString(drExcel.Item(18)) = "" Then
                         row("Cont") = ""
                     Else
-                        row("Cont") = dr16.Item(18)
+                        row("Cont") = drExcel.Item(18)
                     End If
-                    row("FornAjuda") = Mid(Trim(dr16.Item(19).ToString), 1, 15)
+                    row("FornAjuda") = Mid(Trim(drExcel.Item(19).ToString), 1, 15)
 
                     'Descricao
                     If sExiste = 0 Then
                         ' With no errors, the spreadsheet description is kept, cut to 80
                         ' characters.
-                        row("Descr") = Mid(Trim(dr16.Item(4).ToString), 1, 80)
+                        row("Descr") = Mid(Trim(drExcel.Item(4).ToString), 1, 80)
                     Else
                         row("Descr") = sDescr
                     End If
@@ -211,7 +211,7 @@ Partial Public Class FrmImportar
         Dim lContador As Long = -1
         bTudoOk = True
 
-        For Each dr16 As DataRow In dtExcel.Rows
+        For Each drExcel As DataRow In dtExcel.Rows
             lContador = lContador + 1
             ' As in PreencheExcel_GALRONIX, row 0 of dtExcel is skipped.
             If lContador > 0 Then
@@ -220,31 +220,31 @@ Partial Public Class FrmImportar
 
                 row = myExcel.NewRow()
                 ' Rows with an empty article code are dropped without a marker.
-                If Not IsDBNull(dr16.Item(0)) Then
+                If Not IsDBNull(drExcel.Item(0)) Then
 
                     sExiste = 0
 
                     'VERIFICAR ERROS
-                    dt = oDados.LerArtigo(dr16.Item(0))
+                    dt = oDados.LerArtigo(drExcel.Item(0))
                     ' A missing article does not clear bTudoOk here; the check after all
                     ' validations does that.
                     If dt.Rows.Count = 0 Then
                         sExiste = 1
-                        row("Artigo") = dr16.Item(0)
+                        row("Artigo") = drExcel.Item(0)
                         row("Erro") = "Artigo não existente!"
                     Else
-                        row("Artigo") = dr16.Item(0)
+                        row("Artigo") = drExcel.Item(0)
                         ' The description comes from the article's master record, not from the
                         ' spreadsheet.
                         sDescr = dt.Rows(0).Item("Nome")
                         row("Descr") = sDescr
                     End If
 
-                    If Not IsDBNull(dr16.Item(1)) And Not dr16.Item(1) Is Nothing Then
+                    If Not IsDBNull(drExcel.Item(1)) And Not drExcel.Item(1) Is Nothing Then
                         ' A cell that is present but not numeric is an error; null cells are left
                         ' empty.
-                        If IsNumeric(dr16.Item(1)) Then
-                            row("PVPsIVA") = Replace(dr16.Item(1).ToString, ".", ",")
+                        If IsNumeric(drExcel.Item(1)) Then
+                            row("PVPsIVA") = Replace(drExcel.Item(1).ToString, ".", ",")
                         Else
                             bTudoOk = False
                             sExiste = 1
@@ -254,9 +254,9 @@ Partial Public Class FrmImportar
                         End If
                     End If
 
-                    If Not IsDBNull(dr16.Item(2)) And Not dr16.Item(2) Is Nothing Then
-                        If IsNumeric(dr16.Item(2)) Then
-                            row("M2") = Replace(dr16.Item(2).ToString, ".", ",")
+                    If Not IsDBNull(drExcel.Item(2)) And Not drExcel.Item(2) Is Nothing Then
+                        If IsNumeric(drExcel.Item(2)) Then
+                            row("M2") = Replace(drExcel.Item(2).ToString, ".", ",")
                         Else
                             bTudoOk = False
                             sExiste = 1
@@ -265,8 +265,8 @@ Partial Public Class FrmImportar
                     End If
                     ' Comp and Larg are copied without validation, with the decimal point turned
                     ' into a comma.
-                    row("Comp") = Replace(dr16.Item(3).ToString, ".", ",")
-                    row("Larg") = Replace(dr16.Item(4).ToString, ".", ",")
+                    row("Comp") = Replace(drExcel.Item(3).ToString, ".", ",")
+                    row("Larg") = Replace(drExcel.Item(4).ToString, ".", ",")
                     row("EXISTE") = sExiste
 
                     ' Covers every error in this row, including a missing article, which does not

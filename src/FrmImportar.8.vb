@@ -33,13 +33,13 @@ Partial Public Class FrmImportar
             Next
 
 
-            Dim _conitionalformat As New GridConditionalFormatDescriptor
-            _conitionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
-            _conitionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
+            Dim _conditionalformat As New GridConditionalFormatDescriptor
+            _conditionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
+            _conditionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
             ' Any row whose Existe value is greater than zero is painted red with white text. This
             ' is how rows for items that already exist stand out.
-            _conitionalformat.Expression = "[Existe] >0"
-            .TableDescriptor.ConditionalFormats.Add(_conitionalformat)
+            _conditionalformat.Expression = "[Existe] >0"
+            .TableDescriptor.ConditionalFormats.Add(_conditionalformat)
 
 
             .TableDescriptor.Columns("Artigo").Width = 100
@@ -123,12 +123,12 @@ Partial Public Class FrmImportar
             Next
 
 
-            Dim _conitionalformat As New GridConditionalFormatDescriptor
-            _conitionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
-            _conitionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
+            Dim _conditionalformat As New GridConditionalFormatDescriptor
+            _conditionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
+            _conditionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
             ' Rows with Existe greater than zero are shown red. Existe itself is hidden below.
-            _conitionalformat.Expression = "[Existe] >0"
-            .TableDescriptor.ConditionalFormats.Add(_conitionalformat)
+            _conditionalformat.Expression = "[Existe] >0"
+            .TableDescriptor.ConditionalFormats.Add(_conditionalformat)
 
 
             .TableDescriptor.Columns("ArtigoLido").Width = 150
@@ -218,13 +218,13 @@ Partial Public Class FrmImportar
             Next
 
 
-            Dim _conitionalformat As New GridConditionalFormatDescriptor
-            _conitionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
-            _conitionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
+            Dim _conditionalformat As New GridConditionalFormatDescriptor
+            _conditionalformat.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
+            _conditionalformat.Appearance.AnyRecordFieldCell.TextColor = Color.White
             ' This uses the same rule as the other layouts: Existe greater than zero marks the row
             ' red.
-            _conitionalformat.Expression = "[Existe] >0"
-            .TableDescriptor.ConditionalFormats.Add(_conitionalformat)
+            _conditionalformat.Expression = "[Existe] >0"
+            .TableDescriptor.ConditionalFormats.Add(_conditionalformat)
 
             .TableDescriptor.Columns("RefArtigo").Width = 140
             .TableDescriptor.Columns("RefArtigo").HeaderText = "Ref. Artigo"

@@ -17,7 +17,7 @@ Partial Public Class FrmImportar
     Dim bPedeBD As Boolean
     Dim sRegIvaNc As String
     Dim sSinalArtigos As String
-    Dim sBD_L3W() As String
+    Dim sBD_GALRONIX() As String
 
     Public Sub New()
         InitializeComponent()
@@ -336,8 +336,8 @@ Partial Public Class FrmImportar
 
             Case "I"
 
-                CarregarBD(sBD_L3W)
-                LerArtDef_L3W(sBD_L3W)
+                CarregarBD(sBD_GALRONIX)
+                LerArtDef_GALRONIX(sBD_GALRONIX)
             Case "A"
                 LerParametros_EspecificoGrilo()
             Case Else

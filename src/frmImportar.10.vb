@@ -12,7 +12,7 @@ Partial Public Class FrmImportar
 #Region "Actualizar Grelha Campos"
 
     ''' <summary>
-    ''' Lays out the grid for the first source format. myExcel must already hold every column named
+    ''' Lays out the grid for the Zenrilio import. myExcel must already hold every column named
     ''' below, since each one is looked up by name.
     ''' </summary>
     Public Sub ActGrelhaCampos_Zenrilio()
@@ -47,8 +47,7 @@ Partial Public Class FrmImportar
             cf1.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
             cf1.Appearance.AnyRecordFieldCell.TextColor = Color.White
             ' Any row whose Existe value is above zero is painted red with white text. A row with
-            ' Existe = 0 keeps the normal look, and so does Existe = 1 only if the value is not
-            ' above zero; for example Existe = 2 turns red.
+            ' Existe = 0 keeps the normal look.
             cf1.Expression = "[Existe] >0"
             .TableDescriptor.ConditionalFormats.Add(cf1)
 
@@ -161,8 +160,8 @@ Partial Public Class FrmImportar
     End Sub
 
     ''' <summary>
-    ''' Lays out the grid for the second source format, with its own columns and widths. The
-    ''' selection, filter and red-row setup repeats the first layout, so a change there should be
+    ''' Lays out the grid for the SOLSANO import, with its own columns and widths. The
+    ''' selection, filter and red-row setup repeats the Zenrilio layout, so a change there should be
     ''' made in both.
     ''' </summary>
     Public Sub ActGrelhaCampos_SOLSANO()
@@ -188,7 +187,7 @@ Partial Public Class FrmImportar
             Dim cf1 As New GridConditionalFormatDescriptor
             cf1.Appearance.AnyRecordFieldCell.Interior = New BrushInfo(Color.Red)
             cf1.Appearance.AnyRecordFieldCell.TextColor = Color.White
-            ' Rows with Existe above zero show in red, as in the first layout.
+            ' Rows with Existe above zero show in red, as in the Zenrilio layout.
             cf1.Expression = "[Existe] >0"
             .TableDescriptor.ConditionalFormats.Add(cf1)
 

@@ -114,8 +114,8 @@ Public Module Apoio
             Case "I"
                 Dim bds() As String = Nothing
                 f.CarregarBD(bds)
-                Definir(f, "sBD_L3W", bds)
-                f.LerArtDef_L3W(bds)
+                Definir(f, "sBD_GALRONIX", bds)
+                f.LerArtDef_GALRONIX(bds)
             Case "A"
                 f.LerParametros_EspecificoGrilo()
         End Select
