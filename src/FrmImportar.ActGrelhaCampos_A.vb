@@ -13,7 +13,7 @@ Imports Syncfusion.XlsIO
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
-#Region "Funcoes Auxiliares"
+#Region "Actualizar Grelha Campos"
 
     ''' <summary>
     ''' Binds the imported sheet to the preview grid and sets the width, header, alignment and

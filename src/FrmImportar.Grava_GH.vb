@@ -6,7 +6,7 @@ Imports Syncfusion.Windows.Forms.Grid.Grouping
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
-#Region "Grava BG----------------------------------------------------------------------------------------------"
+#Region "Grava Zenrilio e SOLSANO"
 
 
     Public Sub Grava_Zenrilio()

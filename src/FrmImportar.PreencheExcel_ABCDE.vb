@@ -7,18 +7,6 @@ Imports System.Windows.Forms.VisualStyles.VisualStyleElement.ProgressBar
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
-#Region "Declarações"
-
-    'dataTables
-
-    'boleanos
-
-    'Strings
-
-    'controlos
-
-#End Region
-
 #Region "Excel - Grilo Artigos"
 
     ''' <summary>

@@ -3,7 +3,6 @@ Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
     Dim sFicheiroisi As String
-    Dim sPercurso As String
     Dim myQueroSair As Boolean = False
     Dim bValidar As Boolean = False
     'excel
