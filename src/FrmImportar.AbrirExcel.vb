@@ -1,7 +1,4 @@
-Imports System.Data.SqlClient
-Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.XlsIO
-Imports System.IO
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

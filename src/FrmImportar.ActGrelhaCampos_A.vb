@@ -1,14 +1,6 @@
-Imports System.Data.SqlClient
-Imports System.Data
-Imports System.Data.OleDb
-Imports Geral
 Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms.Grid
-Imports System.Windows.Forms
-Imports Syncfusion.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports System.Drawing
-Imports Syncfusion.XlsIO
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

@@ -1,8 +1,3 @@
-Imports System.Math
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
-Imports Syncfusion.XlsIO
-Imports System.Drawing
 Imports Syncfusion.Windows.Forms.Grid
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

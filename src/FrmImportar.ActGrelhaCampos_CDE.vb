@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports Syncfusion
 Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms.Grid

@@ -1,8 +1,5 @@
-Imports System.Data.OleDb
-Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports Syncfusion.Windows.Forms
 Imports Syncfusion.GridHelperClasses
 
 Partial Public Class FrmImportar

@@ -1,7 +1,4 @@
-Imports Syncfusion.XlsIO
-
 Imports Syncfusion.Drawing
-Imports Syncfusion.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.GridHelperClasses

@@ -1,13 +1,7 @@
-Imports System.Data
-Imports System.Drawing
-Imports System.data.OleDb
-Imports System.Net.Mail
-
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.GridHelperClasses
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.Drawing
-Imports Syncfusion.Windows.Forms
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,4 @@
-Imports System.Data.SqlClient
-Imports System.Data.OleDb
 Imports Syncfusion.Grouping
-Imports Syncfusion.XlsIO
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

@@ -1,6 +1,3 @@
-Imports Syncfusion.Windows.Forms.Grid.Grouping
-
-
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

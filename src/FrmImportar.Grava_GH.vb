@@ -1,7 +1,4 @@
-Imports ImportarArtigosPrecos.RotinasBase
 Imports Syncfusion.Grouping
-Imports Syncfusion.Windows.Forms.Grid.Grouping
-
 
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form

@@ -1,18 +1,3 @@
-Imports System.Data.OleDb
-Imports Syncfusion
-Imports Syncfusion.Windows
-Imports Syncfusion.Windows.Forms
-Imports Syncfusion.Windows.Forms.Grid
-Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports Syncfusion.Drawing
-Imports Syncfusion.GridHelperClasses
-Imports Syncfusion.Grouping
-
-Imports Syncfusion.XlsIO
-
-Imports System.Drawing.Imaging
-
-
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,3 @@
-Imports System.Data
-Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports Syncfusion.GridHelperClasses
-
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

@@ -1,9 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports Syncfusion.Windows.Forms.Grid.Grouping
-Imports Syncfusion.GridHelperClasses
-Imports Syncfusion.Windows.Forms.Grid
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement.ProgressBar
-
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

@@ -1,12 +1,3 @@
-Imports System.Drawing.Printing
-Imports Syncfusion.Grouping
-
-Imports Syncfusion.XlsIO
-
-Imports System.Runtime.InteropServices
-Imports System.Type
-
-
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 

@@ -1,6 +1,3 @@
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
-Imports Syncfusion.XlsIO
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Syncfusion.Windows.Forms

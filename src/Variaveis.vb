@@ -1,5 +1,3 @@
-Imports System.Data.OleDb
-
 Module Variaveis
     Public mySession As cl_sessao
     ''' <summary>
