@@ -4,7 +4,6 @@
 ' DataGridView's like, or are kept and not drawn.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
-Imports Syncfusion.Windows.Forms.Grid
 
 Namespace Syncfusion.Drawing
     Public Class BrushInfo
